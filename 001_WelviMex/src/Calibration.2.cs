@@ -1,14 +1,7 @@
 using System.Net.Sockets;
 using WelviMex.Services;
-using AxisLaserShared.dto;
-using WelviMex.RayonPylone;
-using MidaTra.HardwareLayer;
-using MidaTra.General.Enum;
-using MidaTra.General;
 using MidaTra.AldetiaRewrite;
-using MidaTra.LaserProtocol;
 using WelviMex.Properties;
-using WelviMex.yopa;
 using WelviMex.Hardware;
 
 namespace WelviMex

@@ -58,6 +58,7 @@ namespace WelviMex
                 {
                     ConfirmExit = tempConf;
                 }
+                UseAtbLibFake = bool.TryParse(ConfigurationManager.AppSettings["useAtbLibFake"], out var useAtbLibFake) && useAtbLibFake;
             }
             catch (Exception ex)
             {

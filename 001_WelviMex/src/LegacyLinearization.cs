@@ -7,7 +7,6 @@ using System.IO;
 using System.Globalization;
 using MathNet.Numerics.LinearAlgebra;
 using WelviMex.Hardware;
-using AxisLaserShared.dto;
 using log4net;
 
 namespace WelviMex

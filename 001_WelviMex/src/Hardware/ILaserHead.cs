@@ -1,15 +1,11 @@
 using ATBLib;
 using log4net;
 using log4net.Config;
-using WelviMex.BObjects.Enume;
 using MathNet.Numerics.Interpolation;
 using System.Threading;
-using AxisLaserUtil;
 using MidaTra;
-using WelviMex.SmartPhantom;
 using WelviMex.Services;
 using WelviMex.BObjects;
-using WelviMex.AxisLaserConstants;
 
 namespace WelviMex.Hardware
 {

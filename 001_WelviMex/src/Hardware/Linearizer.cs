@@ -1,3 +1,4 @@
+using WelviMex.Hardware.Impl;
 using WelviMex.BObjects;
 using System;
 

@@ -74,7 +74,7 @@ namespace WelviMex.TPS
                 IList<TpsFileInfo> fileList = new List<TpsFileInfo>();
                 // Windows servers end lines with "\r\n"; GetList trims each record, so the
                 // trailing "\r" does not reach the parsers.
-                string[] files = res.Split("\n");
+                string[] files = res.Split('\n');
                 log.DebugFormat("Received {0} file entrie(s)", files.Length);
                 foreach (FileStruct fstr in GetList(files))
                 {

@@ -1,10 +1,7 @@
 using ATBLib;
 using WelviMex.BObjects;
-using WelviMex.Exceptions;
 using WelviMex.Properties;
 using WelviMex.Services;
-using WelviMex.Utils;
-using WelviMex.XPS;
 using log4net;
 using System;
 using System.Globalization;
@@ -257,7 +254,7 @@ internal abstract class Head : ILaserHead
     /// </summary>
     protected void OnTranslationStepperFailure(Stepper sender, Stepper.FailureReason reason)
     {
-        if (reason == Stepper.FailureReason.MaintenanceSwitchOpened)
+        if (reason == Stepper.FailureReason.Offline)
         {
             Log.WarnFormat("{0} is now offline", TypeTete);
             StatutTete = StatutTeteEnum.Offline;

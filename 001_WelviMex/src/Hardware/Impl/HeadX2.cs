@@ -1,7 +1,6 @@
 using System;
 using WelviMex.BObjects;
 using WelviMex.Services;
-using MidaTra.Tools;
 using MidaTra.Exceptions;
 using ATBLib;
 

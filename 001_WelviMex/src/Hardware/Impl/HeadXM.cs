@@ -1,5 +1,4 @@
 using WelviMex.BObjects;
-using MidaTra.Tools;
 using MidaTra.Exceptions;
 using ATBLib;
 using System.Windows.Forms;

@@ -317,7 +317,7 @@ namespace WelviMex.Hardware.Impl
             try
             {
                 // Only the first refreshed state byte is returned, as the output state.
-                Device.Refresh(0, 0, 0, 0, ref rstate, ref state2, ref state3, ref state4);
+                Device.Refresh(0, 0, 0, 0, out rstate, out state2, out state3, out state4);
             }
             catch (Exception e) { HandleException(e); }
             return rstate;

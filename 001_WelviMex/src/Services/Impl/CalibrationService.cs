@@ -102,7 +102,7 @@ namespace WelviMex.Services.Impl
                     // COM abort HRESULT returned to the scanner.
                     if (progress(ref cpContext)) return E_ABORT;
                 }
-                return WPFUtil.WIN32_S_OK;
+                return (int)HRESULT.S_OK;
             }
         }
 

@@ -52,7 +52,7 @@ namespace WelviMex.Services.Impl
         /// the switch is reached.
         /// </summary>
         private string parseLegacyReferentiel(string str){
-            switch (Enum.Parse<ReferentielEnum>(str, ignoreCase: true))
+            switch ((ReferentielEnum)Enum.Parse(typeof(ReferentielEnum), str, ignoreCase: true))
             {
                 case ReferentielEnum.DICOM: return "XzY";
                 case ReferentielEnum.DICOMInv: return "xZy";

@@ -60,11 +60,11 @@ private const string EXTENSION = "Pdf";
             // The target directory is not created here, unlike in the movement report, so it must
             // already exist.
             result = Path.Combine(archivageService.GetCQRep(ArchiveType.Calibration), pdfName);
-            Font fonti = FontFactory.GetFont("Arial", 6, Font.ITALIC, BaseColor.DARK_GRAY);
+            Font fonti = FontFactory.GetFont("Arial", 6, Font.ITALIC, BaseColor.DarkGray);
             Font fontParagraph = FontFactory.GetFont("Arial", 10);
-            Font fontTitle = FontFactory.GetFont("Arial", 18, Font.BOLD, BaseColor.BLACK);
-            Font fontaxeGreen = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.GREEN);
-            Font fontaxeRed = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.RED);
+            Font fontTitle = FontFactory.GetFont("Arial", 18, Font.BOLD, BaseColor.Black);
+            Font fontaxeGreen = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.Green);
+            Font fontaxeRed = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.Red);
 
             Document doc = new Document();
             PdfWriter.GetInstance(doc, new FileStream(result, FileMode.Create));
@@ -75,7 +75,9 @@ private const string EXTENSION = "Pdf";
             doc.AddTitle(Messages.CQ_Titre);
             doc.SetPageSize(PageSize.A4);
 
-            Image logo = Image.GetInstance(Messages.Logo, BaseColor.WHITE);
+            var logoPng = new MemoryStream();
+            Messages.Logo.Save(logoPng, System.Drawing.Imaging.ImageFormat.Png);
+            Image logo = Image.GetInstance(logoPng.ToArray());
             logo.ScaleToFit(98f, 32f);
             logo.Alignment = Image.TEXTWRAP;
             logo.IndentationRight = 10f;
@@ -83,21 +85,21 @@ private const string EXTENSION = "Pdf";
             Paragraph title = new Paragraph(Messages.CQ_Titre, fontTitle);
             title.Alignment = Element.ALIGN_JUSTIFIED;
 
-            doc.Add(Chunk.NEWLINE);
+            doc.Add(Chunk.Newline);
             doc.Add(logo);
             doc.Add(title);
-            doc.Add(Chunk.NEWLINE);
-            doc.Add(Chunk.NEWLINE);
+            doc.Add(Chunk.Newline);
+            doc.Add(Chunk.Newline);
 
             Paragraph pCenter = new Paragraph();
             pCenter.Add(new Phrase(Messages.CQ_ApplicationVersion + "   " + ZalvariaUtil.Tools.GetApplicationVersionStr(), fontParagraph));
-            pCenter.Add(Chunk.NEWLINE);
+            pCenter.Add(Chunk.Newline);
             pCenter.Add(new Phrase(string.Format(Messages.CQ_Centre, GlobalConfiguration.Instance.Site + "/" + GlobalConfiguration.Instance.HitVersion), fontParagraph));
-            pCenter.Add(Chunk.NEWLINE);
+            pCenter.Add(Chunk.Newline);
             pCenter.Add(new Phrase(string.Format(Messages.CQ_Norme, hitSystem.CoordinateSystem), fontParagraph));
-            pCenter.Add(Chunk.NEWLINE);
+            pCenter.Add(Chunk.Newline);
             pCenter.Add(new Phrase(string.Format(Messages.CQ_Date, System.DateTime.Now.ToString("G", System.Globalization.CultureInfo.CurrentCulture), fontParagraph)));
-            pCenter.Add(Chunk.NEWLINE);
+            pCenter.Add(Chunk.Newline);
             pCenter.Alignment = Element.ALIGN_RIGHT;
 
             doc.Add(pCenter);
@@ -109,15 +111,15 @@ private const string EXTENSION = "Pdf";
                (fSmart ? Messages.CQ_CalibrationSmartBy : Messages.CQ_CalibrationManualBy) + "   " + _systemUserCourant.Nom + " " + _systemUserCourant.Prenom, fontParagraph));
 
             doc.Add(pSignatureUtilisateur);
-            doc.Add(Chunk.NEWLINE);
-            doc.Add(Chunk.NEWLINE);
+            doc.Add(Chunk.Newline);
+            doc.Add(Chunk.Newline);
 
             // Three columns: head type, previous calibration, new calibration. The three header
             // cells below must be added before the per-head rows so each head fills exactly one
             // row.
             PdfPTable tableauResultatCalibration = new PdfPTable(3);
             tableauResultatCalibration.WidthPercentage = 100.0f;
-            tableauResultatCalibration.DefaultCell.BorderColor = BaseColor.LIGHT_GRAY;
+            tableauResultatCalibration.DefaultCell.BorderColor = BaseColor.LightGray;
             tableauResultatCalibration.DefaultCell.BorderWidth = 0.0f;
             tableauResultatCalibration.DefaultCell.HorizontalAlignment = Element.ALIGN_CENTER;
             tableauResultatCalibration.DefaultCell.VerticalAlignment = Element.ALIGN_MIDDLE;
@@ -195,8 +197,8 @@ private const string EXTENSION = "Pdf";
             }
 
             doc.Add(tableauResultatCalibration);
-            doc.Add(Chunk.NEWLINE);
-            doc.Add(Chunk.NEWLINE);
+            doc.Add(Chunk.Newline);
+            doc.Add(Chunk.Newline);
 
             // isoDistance is a field initializer read from configuration when the service is
             // built, so later configuration changes are not seen.
@@ -205,7 +207,7 @@ private const string EXTENSION = "Pdf";
                 Alignment = Element.ALIGN_JUSTIFIED
             };
             doc.Add(message);
-            doc.Add(Chunk.NEWLINE);
+            doc.Add(Chunk.Newline);
 
             Paragraph sign = new Paragraph(Messages.CQ_Sign, fontParagraph)
             {
@@ -316,11 +318,11 @@ private const string EXTENSION = "Pdf";
             }
             string result = Path.Combine(dir, pdfName);
 
-            Font fonti = FontFactory.GetFont("Arial", 6, Font.ITALIC, BaseColor.DARK_GRAY);
+            Font fonti = FontFactory.GetFont("Arial", 6, Font.ITALIC, BaseColor.DarkGray);
             Font fontParagraph = FontFactory.GetFont("Arial", 10);
-            Font fontTitle = FontFactory.GetFont("Arial", 18, Font.BOLD, BaseColor.BLACK);
-            Font fontaxeGreen = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.GREEN);
-            Font fontaxeRed = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.RED);
+            Font fontTitle = FontFactory.GetFont("Arial", 18, Font.BOLD, BaseColor.Black);
+            Font fontaxeGreen = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.Green);
+            Font fontaxeRed = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.Red);
 
             Document doc = new Document();
             try
@@ -335,7 +337,9 @@ private const string EXTENSION = "Pdf";
                 doc.AddTitle(Messages.CQ_Titre);
                 doc.SetPageSize(PageSize.A4);
 
-                Image logo = Image.GetInstance(Messages.Logo, BaseColor.WHITE);
+                var logoPng = new MemoryStream();
+            Messages.Logo.Save(logoPng, System.Drawing.Imaging.ImageFormat.Png);
+            Image logo = Image.GetInstance(logoPng.ToArray());
                 // The logo is scaled to 32x32, unlike 98x32 in the calibration report.
                 logo.ScaleToFit(32f, 32f);
                 logo.Alignment = Image.TEXTWRAP;
@@ -344,30 +348,30 @@ private const string EXTENSION = "Pdf";
                 Paragraph title = new Paragraph(Messages.CQ_Titre, fontTitle);
                 title.Alignment = Element.ALIGN_JUSTIFIED;
 
-                doc.Add(Chunk.NEWLINE);
+                doc.Add(Chunk.Newline);
                 doc.Add(logo);
                 doc.Add(title);
-                doc.Add(Chunk.NEWLINE);
-                doc.Add(Chunk.NEWLINE);
+                doc.Add(Chunk.Newline);
+                doc.Add(Chunk.Newline);
 
                 Paragraph pCenter = new Paragraph();
                 pCenter.Add(new Phrase(string.Format(Messages.CQ_Centre, GlobalConfiguration.Instance.Site + "/" + GlobalConfiguration.Instance.HitVersion), fontParagraph));
-                pCenter.Add(Chunk.NEWLINE);
+                pCenter.Add(Chunk.Newline);
                 pCenter.Add(new Phrase(string.Format(Messages.CQ_Norme, hitSystem.CoordinateSystem), fontParagraph));
-                pCenter.Add(Chunk.NEWLINE);
+                pCenter.Add(Chunk.Newline);
                 pCenter.Add(new Phrase(string.Format(Messages.CQ_Date, System.DateTime.Now.ToString("G", System.Globalization.CultureInfo.CurrentCulture), fontParagraph)));
-                pCenter.Add(Chunk.NEWLINE);
+                pCenter.Add(Chunk.Newline);
                 pCenter.Alignment = Element.ALIGN_RIGHT;
 
                 doc.Add(pCenter);
-                doc.Add(Chunk.NEWLINE);
-                doc.Add(Chunk.NEWLINE);
+                doc.Add(Chunk.Newline);
+                doc.Add(Chunk.Newline);
 
                 // The header row must contain exactly three cells, matching the three nested
                 // tables that GetHistoRow returns for each log line.
                 PdfPTable tableauResultatCalibration = new PdfPTable(3);
                 tableauResultatCalibration.WidthPercentage = 100.0f;
-                tableauResultatCalibration.DefaultCell.BorderColor = BaseColor.LIGHT_GRAY;
+                tableauResultatCalibration.DefaultCell.BorderColor = BaseColor.LightGray;
                 tableauResultatCalibration.DefaultCell.BorderWidth = 0.0f;
                 tableauResultatCalibration.DefaultCell.HorizontalAlignment = Element.ALIGN_CENTER;
                 tableauResultatCalibration.DefaultCell.VerticalAlignment = Element.ALIGN_MIDDLE;
@@ -515,7 +519,6 @@ private const string EXTENSION = "Pdf";
                 // The Close call ends the document in iTextSharp. It runs even on failure, so the
                 // FileStream opened by PdfWriter is released.
                 doc.Close();
-                doc.CloseDocument();
             }
             return result;
         }

@@ -244,23 +244,23 @@ namespace WelviMex.Services.Impl
         }
 
         /// <summary>
-        /// Expects a unit axis vector from GetIECAxisPosition. The test is on +1 only, so a
-        /// negative X or Y component falls through to the Z branch.
+        /// Expects a unit axis vector from GetIECAxisPosition; the origin takes the sign of the
+        /// axis, so an inverted axis reads its origin inverted too.
         /// </summary>
         private Double getOriginXYZ(Position axePosition)
         {
             Double result;
-            if (axePosition.XCoordinate == 1)
+            if (Math.Abs(axePosition.XCoordinate) == 1)
             {
-                result = laserDisplacedOrigin.XCoordinate;
+                result = axePosition.XCoordinate * laserDisplacedOrigin.XCoordinate;
             }
-            else if (axePosition.YCoordinate == 1)
+            else if (Math.Abs(axePosition.YCoordinate) == 1)
             {
-                result = laserDisplacedOrigin.YCoordinate;
+                result = axePosition.YCoordinate * laserDisplacedOrigin.YCoordinate;
             }
             else
             {
-                result = laserDisplacedOrigin.ZCoordinate;
+                result = axePosition.ZCoordinate * laserDisplacedOrigin.ZCoordinate;
             }
             return result;
         }

@@ -135,7 +135,7 @@ namespace WelviMex.Services.Impl
             laserHead.moveToMechanicalZero(false);
             Boolean result = true;
 
-            linearizationDevice.WaitDone();
+            linearizationDevice.WaitDone(null);
             laserHead.Translation.WaitDone();
             return result;
         }
@@ -239,10 +239,10 @@ namespace WelviMex.Services.Impl
             {
                 try
                 {
-                    // The device move is started before the head move so both run together. A true
-                    // return is treated as unstable, but the exception is raised only after both
-                    // moves finish.
-                    Boolean stable = !linearizationDevice.XMoveMetricOpenLoopNoWait(v, attenteDisponibiliteCallback);
+                    // The device move is started before the head move so both run together. A false
+                    // return (target out of range) is treated as unstable, but the exception is
+                    // raised only after both moves finish.
+                    Boolean stable = linearizationDevice.XMoveMetricOpenLoopNoWait(v, attenteDisponibiliteCallback);
 
                     if (isValidation)
                     {

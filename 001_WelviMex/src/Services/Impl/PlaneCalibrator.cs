@@ -9,11 +9,9 @@ using log4net;
 using WelviMex.Hardware;
 using WelviMex.Hardware.Impl;
 using WelviMex.Properties;
-using ZalvariaUtil.Events;
 
 using MathNet.Numerics.LinearAlgebra;
 
-using MidaTra.Core.Collections.Specialized;
 using MidaTra.Exceptions;
 
 
