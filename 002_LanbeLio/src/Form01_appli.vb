@@ -50,8 +50,8 @@ Public Class Form01_appli
 
     ' Calcule l'échelle DPI actuelle par rapport à une référence de 96 DPI
     Private Sub CalculateDpiScale()
-        ' Utilise la propriété DeviceDpi de la surface
-        currentDpiScale = Me.DeviceDpi / baseDpi
+        ' Utilise la résolution horizontale (DpiX) de la surface
+        currentDpiScale = Me.CreateGraphics().DpiX / baseDpi
     End Sub
 
     ' Convertit une valeur basée sur 96 DPI vers la taille actuelle du DPI
@@ -195,7 +195,7 @@ Public Class Form01_appli
             ' Side items are matched to their head through Tag. The System item has Tag Nothing,
             ' so it is never matched.
             If Smi.Tag IsNot Nothing AndAlso Smi.Tag.Equals(laserHead) Then
-                If State = StatutTeteEnum.Calibree Then
+                If State = StatutTeteEnum.Online Then
                     ' Only bits 4 and 2 of LaserActif choose the icon; any other bits are masked
                     ' out. Example: LaserActif = 7 gives 7 And 6 = 6, so the red-green icon. These
                     ' two values match the red (4) and green (2) images used for the colour items
@@ -211,13 +211,13 @@ Public Class Form01_appli
                             Smi.Image = My.Resources.AcceptRedGreen
                     End Select
 
-                ElseIf State = StatutTeteEnum.Failed Then
+                ElseIf State = StatutTeteEnum.InError Then
                     Smi.Image = My.Resources.fermer_croix_supprimer
 
-                ElseIf laserHead.StatutTete = StatutTeteEnum.Disconnected Then
+                ElseIf laserHead.StatutTete = StatutTeteEnum.Offline Then
                     Smi.Image = My.Resources.Important1
 
-                ElseIf State = StatutTeteEnum.UnCalibrated Then
+                ElseIf State = StatutTeteEnum.Recovering Then
                     Smi.Image = My.Resources.icone_sablier
 
                 Else
@@ -233,7 +233,7 @@ Public Class Form01_appli
         ' and stays hidden when there are no heads.
         Dim needWarningIcon = False
         For Each lh In HitSystem.Instance.TetesMap.Values.ToList
-            If lh.StatutTete <> StatutTeteEnum.Calibree Then
+            If lh.StatutTete <> StatutTeteEnum.Online Then
                 needWarningIcon = True
             End If
         Next
@@ -943,14 +943,14 @@ Public Class Form01_appli
     Private Sub CalibrationReportsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CalibrationReportsToolStripMenuItem.Click
         OpenQAReportDialog.Title = "Open calibration Report"
         ' Each report type opens in its own archive folder.
-        OpenQAReportDialog.InitialDirectory = ServiceFactory.Instance.CreateArchivageService().GetQADirectory(ArchiveType.CalibrationCheck)
+        OpenQAReportDialog.InitialDirectory = ServiceFactory.Instance.CreateArchivageService().GetQADirectory(ArchiveType.Calibration)
         OpenQAReportDialog.Filter = "PDF files|*.pdf"
         OpenQAReportDialog.ShowDialog()
     End Sub
 
     Private Sub MvtReportsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MvtReportsToolStripMenuItem.Click
         OpenQAReportDialog.Title = "Open movement Report"
-        OpenQAReportDialog.InitialDirectory = ServiceFactory.Instance.CreateArchivageService().GetQADirectory(ArchiveType.DegreeCheck)
+        OpenQAReportDialog.InitialDirectory = ServiceFactory.Instance.CreateArchivageService().GetQADirectory(ArchiveType.Deplacement)
         OpenQAReportDialog.Filter = "PDF files|*.pdf|CSV files|*.csv"
         OpenQAReportDialog.ShowDialog()
     End Sub
@@ -1007,7 +1007,7 @@ Public Class Form01_appli
                     Dim logFiles As String() = Directory.GetFiles(logDir, "*", SearchOption.AllDirectories)
                     For Each logFile In logFiles
                         ' Entry names keep the log prefix and any subfolder path.
-                        Dim relativePath As String = Path.Combine("log", Path.GetRelativePath(logDir, logFile))
+                        Dim relativePath As String = Path.Combine("log", logFile.Substring(logDir.Length + 1))
                         ' Each entry is read from a temporary copy, not the live log file. Finally
                         ' deletes the copy even when adding the entry fails.
                         Dim tempFilePath As String = Path.GetTempFileName()
@@ -1021,11 +1021,11 @@ Public Class Form01_appli
                 End If
 
                 ' 2. Add config directory contents (root level)
-                Dim configDir As String = Path.Combine(baseDir, "config")
+                Dim configDir As String = Path.Combine(baseDir, "Config")
                 If Directory.Exists(configDir) Then
                     Dim configFiles As String() = Directory.GetFiles(configDir, "*", SearchOption.AllDirectories)
                     For Each configFile In configFiles
-                        Dim relativePath As String = Path.Combine("config", Path.GetRelativePath(configDir, configFile))
+                        Dim relativePath As String = Path.Combine("config", configFile.Substring(configDir.Length + 1))
                         archive.CreateEntryFromFile(configFile, relativePath)
                     Next
                 End If

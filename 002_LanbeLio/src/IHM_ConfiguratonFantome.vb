@@ -142,9 +142,9 @@ Public Class IHM_ConfiguratonFantome
         DGV_Tetes.Columns(5).Visible = isAdmin
         DGV_Tetes.Columns(6).Visible = isAdmin
         ' The widths are logical units and are scaled to the current DPI.
-        Width = LogicalToDeviceUnits(IIf(isAdmin, 1071, 320))
-        DGV_Tetes.Width = LogicalToDeviceUnits(IIf(isAdmin, 559, 269))
-        GB_Tetes.Width = LogicalToDeviceUnits(IIf(isAdmin, 581, 291))
+        Width = CInt(CreateGraphics().DpiX / 96 * IIf(isAdmin, 1071, 320))
+        DGV_Tetes.Width = CInt(CreateGraphics().DpiX / 96 * IIf(isAdmin, 559, 269))
+        GB_Tetes.Width = CInt(CreateGraphics().DpiX / 96 * IIf(isAdmin, 581, 291))
         CenterToScreen()
         ' Filling the controls fires the change events, so the flag is cleared only after loading.
         HasContentChanged = False

@@ -56,8 +56,8 @@ Public Class IHM_EtalonnageManuel
             Try
                 ' Reloads the stored calibration so values from an unfinished or unsaved run are
                 ' discarded.
-                WelviMex.Hardware.Impl.HitSystem.Instance.ChargementEtalonnage()
-                WelviMex.Hardware.Impl.HitSystem.Instance.SwitchAllLaserToInitialColor()
+                WelviMex.Hardware.HitSystem.Instance.ChargementEtalonnage()
+                WelviMex.Hardware.HitSystem.Instance.SwitchAllLaserToInitialColor()
 
                 Me.Close()
             Catch ex As Exception
@@ -82,7 +82,7 @@ Public Class IHM_EtalonnageManuel
         Try
             Me.LaserHeadAssocie.AxisLinearization.Record()
             MsgBox(My.Resources.Messages.Confirm_etalonnageabieneteenregistre)
-            WelviMex.Hardware.Impl.HitSystem.Instance.SwitchAllLaserToInitialColor()
+            WelviMex.Hardware.HitSystem.Instance.SwitchAllLaserToInitialColor()
             Me.Close()
         Catch ex As Exception
             log.ErrorFormat("Btn_Sauvegarder_Click: {0}", ex.Message)

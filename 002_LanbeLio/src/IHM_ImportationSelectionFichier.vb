@@ -16,10 +16,10 @@ Public Class IHM_ImportationSelectionFichier
     Public Property ParsedSeance As BObjects.RtPlan = Nothing
 
     Private Sub IHM_ImportationSource_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Me.LBox_TPS.DataSource = Hardware.Impl.HitSystem.Instance.TpsSources
+        Me.LBox_TPS.DataSource = Hardware.HitSystem.Instance.TpsSources
         Me.LBox_TPS.DisplayMember = "Name"
         ' The saved index can exceed the current number of sources, so fall back to the first one.
-        If My.Settings.TpsSourceIndex >= Hardware.Impl.HitSystem.Instance.TpsSources.Count Then
+        If My.Settings.TpsSourceIndex >= Hardware.HitSystem.Instance.TpsSources.Count Then
             Me.LBox_TPS.SelectedIndex = 0
         Else
             Me.LBox_TPS.SelectedIndex = My.Settings.TpsSourceIndex
@@ -106,7 +106,7 @@ Public Class IHM_ImportationSelectionFichier
             Try
                 ' Direct opening always uses the first configured source and neither saves
                 ' settings nor closes the form.
-                Me.selectedSource = Hardware.Impl.HitSystem.Instance.TpsSources.First()
+                Me.selectedSource = Hardware.HitSystem.Instance.TpsSources.First()
                 Me.Traiter_Direct(Me.selectedSource.RetrieveFile(fileName), Me.selectedSource.SourceDefinition)
             Catch ex As Exception
                 Me.log.ErrorFormat("Ouvrir_Direct: {0}", ex.Message)

@@ -1,6 +1,6 @@
 Option Compare Text
-Imports LanbeLio.WelviMex.BObjects
-Imports LanbeLio.WelviMex.Services
+Imports WelviMex.BObjects
+Imports WelviMex.Services
 Public Class IHM_ModifierUtilisateur
     Private ReadOnly log As log4net.ILog = log4net.LogManager.GetLogger("IHM_ModifierUtilisateur")
 

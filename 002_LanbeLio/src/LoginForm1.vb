@@ -54,7 +54,7 @@ Public Class LoginForm1
                 BObjects.SystemUser.CurrentUser = ServiceFactory.Instance.CreateUtilisateurService().CurrentUser
                 Cursor.Current = Cursors.Default
                 My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Exclamation)
-                frmmain = New Form01_appli()
+                frmmain = Form01_appli
                 frmmain.Show()
                 ' Must be set before Close below; otherwise FormClosing would call
                 ' Application.Exit right after the main window opened.

@@ -2,10 +2,8 @@ Option Compare Text
 
 Imports System.ComponentModel
 Imports WelviMex
-Imports WelviMex.Lang
 Imports WelviMex.Hardware
 Imports WelviMex.Hardware.Impl
-Imports WelviMex.Converter
 Imports WelviMex.BObjects
 Imports WelviMex.Services
 Imports System.Math

@@ -1,5 +1,4 @@
 Imports WelviMex.Hardware
-Imports AxisLaserUtil
 Imports log4net
 Imports MidaTra.Exceptions
 

@@ -72,7 +72,7 @@ Public Class UserControlCalibrationAutomatiqueContainer
             If (_objectTete IsNot Nothing) Then
                 For Each tete As ILaserHead In _objectTete
                     ' Only heads in the Calibrable state get a row.
-                    If (tete.StatutTete = StatutTeteEnum.Calibrable) Then
+                    If (tete.StatutTete = StatutTeteEnum.Online) Then
                         location = InitControl(tete, location, False)
                     End If
                 Next

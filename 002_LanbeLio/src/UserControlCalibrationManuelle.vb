@@ -40,7 +40,7 @@ Public Class UserControlCalibrationManuelle
         Try
             ' Nothing happens unless the head is in calibration state, so a reload request made in
             ' any other state is silently ignored.
-            If _laserHeadSelected.StatutTete = StatutTeteEnum.ETAT_CALIBRATION Then
+            If _laserHeadSelected.StatutTete = StatutTeteEnum.Online Then
                 InitialisationCalibration(calibration)
                 LimitsInBlack()
                 Me.Refresh()
@@ -184,7 +184,7 @@ Public Class UserControlCalibrationManuelle
 
         Try
             ' Outside calibration state the position buttons keep their previous text.
-            If _laserHeadSelected.StatutTete = StatutTeteEnum.ETAT_CALIBRATION Then
+            If _laserHeadSelected.StatutTete = StatutTeteEnum.Online Then
                 PosActuelRotation.Text = _laserHeadSelected.RotationFromMotor.ToString()
                 PosActuelTranslation.Text = _laserHeadSelected.XFromEncoderRounded.ToString()
                 PosActuelTilt.Text = _laserHeadSelected.TiltFromMotor.ToString()
@@ -287,7 +287,7 @@ Public Class UserControlCalibrationManuelle
             ' are coloured by the sign of the target, so step -50 from 20 gives -30 and turns the
             ' minimum red. A target of exactly 0 leaves the colours as they were.
             Dim pos As Double = consigne + _laserHeadSelected.XFromMotor
-            If MouvementTete(_laserHeadSelected, TypeMoteurEnum.X, pos) Then
+            If MouvementTete(_laserHeadSelected, TypeMoteurEnum.RailX, pos) Then
                 If pos < 0 Then
                     minTranslation.ForeColor = Color.Red
                     maxTranslation.ForeColor = Color.Black
@@ -325,7 +325,7 @@ Public Class UserControlCalibrationManuelle
                     minTilt.ForeColor = Color.Black
                     maxTilt.ForeColor = Color.Black
                 End If
-                MouvementTete(_laserHeadSelected, TypeMoteurEnum.Tilt, pos)
+                MouvementTete(_laserHeadSelected, TypeMoteurEnum.Teta, pos)
             End If
         Catch ex As Exception
             log.ErrorFormat("Tilt_Click: {0}", ex.Message)
@@ -350,7 +350,7 @@ Public Class UserControlCalibrationManuelle
                     minRotation.ForeColor = Color.Black
                     maxRotation.ForeColor = Color.Black
                 End If
-                MouvementTete(_laserHeadSelected, TypeMoteurEnum.Rotation, pos)
+                MouvementTete(_laserHeadSelected, TypeMoteurEnum.Phi, pos)
             End If
         Catch ex As Exception
             log.ErrorFormat("Rotation_Click: {0}", ex.Message)

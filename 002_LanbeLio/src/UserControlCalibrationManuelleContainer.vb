@@ -94,7 +94,7 @@ Public Class UserControlCalibrationManuelleContainer
             userCtrl.BackColor = backColor
             userCtrl.InitTrackBars()
             ' Heads not EN_SERVICE are shown but disabled.
-            If laserHead.StatutTete <> StatutTeteEnum.EN_SERVICE Then
+            If laserHead.StatutTete <> StatutTeteEnum.Online Then
                 userCtrl.Enabled = False
             Else
                 ' LaserActif 4 shows the red image and 2 the green one, and any other value keeps
@@ -223,7 +223,7 @@ Public Class UserControlCalibrationManuelleContainer
             Catch
                 ' A head that fails here is marked HORS_SERVICE and does not count as a
                 ' modification.
-                head.StatutTete = StatutTeteEnum.HORS_SERVICE
+                head.StatutTete = StatutTeteEnum.InError
             End Try
         Next
 

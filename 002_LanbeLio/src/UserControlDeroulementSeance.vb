@@ -3,7 +3,7 @@ Imports ZalvariaUtil
 Imports WelviMex
 Imports WelviMex.BObjects
 Imports WelviMex.Services
-Imports WelviMex.Hardware.Impl
+Imports WelviMex.Hardware
 Imports log4net
 Imports System.Threading
 

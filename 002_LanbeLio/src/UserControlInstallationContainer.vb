@@ -108,7 +108,7 @@ Public Class UserControlInstallationContainer
                 installationControl.LaserHeadSelect.ChangementCouleur(installationControl.LaserHeadSelect.LaserActifInitial)
             Next
 
-            WelviMex.Hardware.Impl.HitSystem.Instance.GoToCalibration()
+            WelviMex.Hardware.HitSystem.Instance.GoToCalibration()
             RaiseCloseUserControl()
         Catch ex As Exception
             log.ErrorFormat("Quitter_Click: {0}", ex.Message())

@@ -4,7 +4,6 @@ Imports WelviMex
 Imports WelviMex.Hardware
 Imports WelviMex.Hardware.Impl
 Imports WelviMex.BObjects
-Imports WelviMex.Hardware.Util
 Imports WelviMex.Services
 
 Public Class UserControlTestPositionsContainer
