@@ -1,0 +1,34 @@
+Imports LanbeLio.My.Resources
+Imports WelviMex.Hardware
+
+<Collection("started program")>
+Public Class LoginTests
+
+    <Fact>
+    Public Sub LoginChecksFieldsThenOpensTheMainWindowWithTheSideMenuAndCloseSessionReturns()
+        Dim login As New LoginForm1()
+        login.Show()
+        login.B_Valider.PerformClick()
+        Assert.Equal(Messages.Alert_Mercidesaisirunusernameetunpassword, login.MsgTextBox.Text)
+        login.TB_Username.Text = "maintuser"
+        login.TB_Password.Text = "wrong"
+        login.B_Valider.PerformClick()
+        Assert.Equal(Messages.Alert_Motdepasseerrone, login.MsgTextBox.Text)
+        login.TB_Password.Text = "SUPERPASS_PLACEHOLDER"
+        login.B_Valider.PerformClick()
+        Application.DoEvents()
+
+        Dim main = LanbeLio.My.MyProject.Forms.Form01_appli
+        Assert.True(main.Visible)
+        Dim items = main.MenuEtatTete.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).ToList()
+        Assert.Equal(HitSystem.Instance.TetesMap.Count + 1, items.Count)
+        For Each head In HitSystem.Instance.TetesMap.Values
+            Assert.Contains(head.TypeTete, items)
+        Next
+
+        main.CloseSessionToolStripMenuItem.PerformClick()
+        Assert.True(main.IsDisposed)
+        Assert.True(LanbeLio.My.MyProject.Forms.LoginForm1.Visible)
+        LanbeLio.My.MyProject.Forms.LoginForm1.Dispose()
+    End Sub
+End Class
