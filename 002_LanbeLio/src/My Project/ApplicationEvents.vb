@@ -20,10 +20,11 @@ Namespace My
         Private Function ShowProgress(value As Integer) As Boolean
             Dim splash = CType(SplashScreen, SplashScreen1)
             If splash.IsHandleCreated Then
-                splash.BeginInvoke(Sub()
-                                       splash.PB_Initialisation.Value = Math.Min(value, splash.PB_Initialisation.Maximum)
-                                       splash.InitLabel.Text = value & " %"
-                                   End Sub)
+                splash.Invoke(Sub()
+                                  splash.PB_Initialisation.Value = Math.Min(value, splash.PB_Initialisation.Maximum)
+                                  splash.InitLabel.Text = value & " %"
+                                  splash.Refresh()
+                              End Sub)
             End If
             Return True
         End Function
