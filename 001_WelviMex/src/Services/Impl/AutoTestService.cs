@@ -25,7 +25,7 @@ internal class AutoTestService : IAutoTestService
     {
         // The file name carries the time to the minute, so two tests started in the same minute
         // write to the same file.
-        var tw = new StreamWriter("log\\HWTest-" + DateTime.Now.ToString("yyyyMMddHHmm") + ".csv");
+        var tw = new StreamWriter("log/HWTest-" + DateTime.Now.ToString("yyyyMMddHHmm") + ".csv");
         try
         {
             var stepCount = 1;
