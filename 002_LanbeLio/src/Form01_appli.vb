@@ -945,6 +945,7 @@ Public Class Form01_appli
         ' Each report type opens in its own archive folder.
         OpenQAReportDialog.InitialDirectory = ServiceFactory.Instance.CreateArchivageService().GetQADirectory(ArchiveType.Calibration)
         OpenQAReportDialog.Filter = "PDF files|*.pdf"
+        OpenQAReportDialog.FileName = String.Empty
         OpenQAReportDialog.ShowDialog()
     End Sub
 
@@ -952,6 +953,7 @@ Public Class Form01_appli
         OpenQAReportDialog.Title = "Open movement Report"
         OpenQAReportDialog.InitialDirectory = ServiceFactory.Instance.CreateArchivageService().GetQADirectory(ArchiveType.Deplacement)
         OpenQAReportDialog.Filter = "PDF files|*.pdf|CSV files|*.csv"
+        OpenQAReportDialog.FileName = String.Empty
         OpenQAReportDialog.ShowDialog()
     End Sub
 

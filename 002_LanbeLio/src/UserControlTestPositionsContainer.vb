@@ -267,6 +267,8 @@ Public Class UserControlTestPositionsContainer
                 For i = 0 To consigne Step PAS
                     _consigneDeplacement = getConsigne(i, _consigneDeplacement)
                     Deplacement(_consigneDeplacement)
+                    ' A stop clicked during the move has already sent the heads to 0 and shown 0.
+                    If Not _testStarted Then Exit Sub
                     TB_progress.Value = i
                     lb_consigne.Text = TB_progress.Value.ToString() & UNITE
                     TB_progress.Refresh()
@@ -288,6 +290,7 @@ Public Class UserControlTestPositionsContainer
             TB_progress.Value = 0
             lb_consigne.Text = TB_progress.Value.ToString() & UNITE
             Attente(_timerValue)
+            If Not _testStarted Then Exit Sub
 
             ' POSITION NEGATIVE
             Try
@@ -298,6 +301,8 @@ Public Class UserControlTestPositionsContainer
                 For i = -PAS To consigne Step -PAS
                     _consigneDeplacement = getConsigne(i, _consigneDeplacement)
                     Deplacement(_consigneDeplacement)
+                    ' A stop clicked during the move has already sent the heads to 0 and shown 0.
+                    If Not _testStarted Then Exit Sub
                     TB_progress.Value = i
                     lb_consigne.Text = TB_progress.Value.ToString() & UNITE
                     TB_progress.Refresh()

@@ -35,7 +35,7 @@ public SystemUser SystemUserCourant
 }
 
 private static readonly log4net.ILog log = log4net.LogManager.GetLogger(typeof(ControleQualiteService));
-private const string EXTENSION = "Pdf";
+private const string EXTENSION = "pdf";
 
         #endregion
 
