@@ -1,0 +1,148 @@
+Imports System.Drawing
+Imports WelviMex
+Imports WelviMex.Hardware
+Imports WelviMex.Services
+
+<Collection("started program")>
+Public Class MovingHeadsTests
+    Private ReadOnly service As IDeplacementService = ServiceFactory.Instance.GetDeplacementService()
+
+    Private Shared Function DayFile(extension As String) As String
+        Dim dir = ServiceFactory.Instance.CreateArchivageService().GetCQRep(ArchiveType.Deplacement)
+        Return IO.Directory.GetFiles(dir, "*_" & Date.Now.ToString("dd-MM-yyyy") & extension).Single()
+    End Function
+
+    Private Shared Function LogTargets() As List(Of String)
+        Return IO.File.ReadAllLines(DayFile(".csv")).Select(Function(l) String.Join(";", l.Split(";"c).Skip(2).Take(3))).ToList()
+    End Function
+
+    Private Shared Function Format(ParamArray values As Double()) As String
+        Return String.Join(";", values.Select(Function(v) v.ToString(GlobalConfiguration.Instance.CoordinatesFormat)))
+    End Function
+
+    Private Sub AssertNear(expected As Double, axe As AxeEnum)
+        Assert.InRange(service.getCurrentPosition(axe), expected - 0.2, expected + 0.2)
+    End Sub
+
+    Private Shared Sub SignOut(main As Form01_appli)
+        main.CloseSessionToolStripMenuItem.PerformClick()
+        LanbeLio.My.MyProject.Forms.LoginForm1.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ManualScreenMovesInsideTheLimitsRefusesOutsideResetsAndQuitWritesTheReport()
+        Dim main = StartedProgram.SignIn("maintuser", "SUPERPASS_PLACEHOLDER")
+        Try
+            main.ManuToolStripMenuItem.PerformClick()
+            Dim uc = main.PanelBase.Controls.OfType(Of UserControlAutoDeplacementPosition)().Single()
+            Assert.Equal(service.getMinPosition(AxeEnum.X).ToString(), uc.Lbl_XMin.Text)
+            Assert.Equal(service.getMaxPosition(AxeEnum.Z).ToString(), uc.Lbl_ZMax.Text)
+            Assert.Equal(0.0.ToString(GlobalConfiguration.Instance.CoordinatesFormat), uc.Lbl_XCur.Text)
+
+            uc.ConsigneX.Text = "25.5"
+            uc.ConsigneY.Text = "-12"
+            uc.ConsigneZ.Text = "40,5"
+            uc.B_DemarrerManuel.PerformClick()
+            Assert.Equal(Format(25.5, -12, 40.5), LogTargets().Last())
+            Assert.Equal(25.5.ToString(GlobalConfiguration.Instance.CoordinatesFormat), uc.Lbl_XCur.Text)
+            AssertNear(-12, AxeEnum.Y)
+            Assert.Equal("", uc.ConsigneX.Text)
+
+            uc.ConsigneX.Text = (service.getMaxPosition(AxeEnum.X) + 1).ToString()
+            Assert.Equal(Color.Red, uc.ConsigneX.ForeColor)
+            Assert.Equal(Color.Red, uc.Lbl_XMax.ForeColor)
+            Dim count = LogTargets().Count
+            uc.B_DemarrerManuel.PerformClick()
+            Assert.Equal(count, LogTargets().Count)
+            AssertNear(25.5, AxeEnum.X)
+
+            uc.ButtonReset.PerformClick()
+            AssertNear(0, AxeEnum.X)
+            AssertNear(0, AxeEnum.Z)
+
+            Dim started = Date.Now.AddSeconds(-1)
+            uc.Quitter.PerformClick()
+            While uc.BackgroundWorker1.IsBusy
+                Application.DoEvents()
+                Threading.Thread.Sleep(50)
+            End While
+            Assert.Empty(main.PanelBase.Controls.OfType(Of UserControlAutoDeplacementPosition)())
+            Assert.True(IO.File.GetLastWriteTime(DayFile(".pdf")) >= started)
+            Assert.Equal(Format(0, 0, 0), LogTargets().Last())
+        Finally
+            SignOut(main)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PositionTestStepsTheCheckedAxesUntilStopThenQuitGoesToCalibration()
+        Dim main = StartedProgram.SignIn("maintuser", "SUPERPASS_PLACEHOLDER")
+        Dim stopper As New Timer With {.Interval = 50}
+        Try
+            main.PositionTestToolStripMenuItem1.PerformClick()
+            Dim uc = main.PanelBase.Controls.OfType(Of UserControlTestPositionsContainer)().Single()
+            uc.Ck_x.Checked = True
+            uc.Ck_y.Checked = True
+            uc.Ck_y.Checked = False
+            uc.Ck_y.Checked = True
+            Dim heads = HitSystem.Instance.TetesX.Select(Function(h) h.TypeTete & " (X) ").Concat(
+                        HitSystem.Instance.TetesY.Select(Function(h) h.TypeTete & " (Y) "))
+            Assert.Equal(heads.OrderBy(Function(s) s), uc.TB_teteactives.Lines.Where(Function(l) l <> "").OrderBy(Function(s) s))
+
+            uc.UcTimer.B_25.PerformClick()
+            Dim before = LogTargets().Count
+            ' Stop is clicked while the heads move from the 10 mm step to the next one.
+            AddHandler stopper.Tick, Sub()
+                                         If uc.lb_consigne.Text = "10 mm" AndAlso uc.L_StatusValue.Text = LanbeLio.My.Resources.Messages.Info_Moving Then
+                                             stopper.Stop()
+                                             uc.B_stop.PerformClick()
+                                         End If
+                                     End Sub
+            stopper.Start()
+            uc.B_start.PerformClick()
+
+            Dim targets = LogTargets().Skip(before).ToList()
+            Assert.Equal(Format(0, 0, 0), targets.First())
+            Assert.Equal(Format(10, 10, 0), targets(1))
+            Assert.Equal(Format(0, 0, 0), targets.Last())
+            AssertNear(0, AxeEnum.X)
+            Assert.Equal(0, uc.TB_progress.Value)
+            Assert.Equal("0 mm", uc.lb_consigne.Text)
+            Assert.True(uc.B_start.Enabled)
+            Assert.False(uc.B_stop.Enabled)
+
+            uc.B_Quitter.PerformClick()
+            Assert.Empty(main.PanelBase.Controls.OfType(Of UserControlTestPositionsContainer)())
+        Finally
+            stopper.Dispose()
+            SignOut(main)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReportMenusOpenTheFileDialogInTheirArchiveFolder()
+        Dim main = StartedProgram.SignIn("maintuser", "SUPERPASS_PLACEHOLDER")
+        Dim titles As New List(Of String)
+        Dim closer As New Timer With {.Interval = 300}
+        AddHandler closer.Tick, Sub()
+                                    For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                        titles.Add(dialog.Text)
+                                        dialog.Close()
+                                    Next
+                                End Sub
+        Try
+            closer.Start()
+            Dim archives = ServiceFactory.Instance.CreateArchivageService()
+            main.OpenQAReportDialog.FileName = IO.Path.GetFullPath(IO.Path.Combine(archives.GetCQRep(ArchiveType.Deplacement), "chosen.pdf"))
+            main.CalibrationReportsToolStripMenuItem.PerformClick()
+            Assert.Equal(archives.GetQADirectory(ArchiveType.Calibration), main.OpenQAReportDialog.InitialDirectory)
+            Assert.Equal("", main.OpenQAReportDialog.FileName)
+            main.MvtReportsToolStripMenuItem.PerformClick()
+            Assert.Equal(archives.GetQADirectory(ArchiveType.Deplacement), main.OpenQAReportDialog.InitialDirectory)
+            Assert.Equal({"Open calibration Report", "Open movement Report"}, titles)
+        Finally
+            closer.Dispose()
+            SignOut(main)
+        End Try
+    End Sub
+End Class
