@@ -42,13 +42,13 @@ Public Class IHM_ListingUtilisateurs
 
             DGV_Utilisateurs.Columns(1).HeaderText = My.Resources.Headers.Head_Nom
             DGV_Utilisateurs.Columns(1).Name = "Name"
-            DGV_Utilisateurs.Columns(1).DataPropertyName = "Name"
+            DGV_Utilisateurs.Columns(1).DataPropertyName = "Nom"
             DGV_Utilisateurs.Columns(1).Resizable = DataGridViewTriState.False
             DGV_Utilisateurs.Columns(1).ReadOnly = True
 
             DGV_Utilisateurs.Columns(2).HeaderText = My.Resources.Headers.Head_Prenom
             DGV_Utilisateurs.Columns(2).Name = "FirstName"
-            DGV_Utilisateurs.Columns(2).DataPropertyName = "FirstName"
+            DGV_Utilisateurs.Columns(2).DataPropertyName = "Prenom"
             DGV_Utilisateurs.Columns(2).Resizable = DataGridViewTriState.False
             DGV_Utilisateurs.Columns(2).ReadOnly = True
 
@@ -59,7 +59,8 @@ Public Class IHM_ListingUtilisateurs
             DGV_Utilisateurs.Columns(3).Resizable = DataGridViewTriState.False
             DGV_Utilisateurs.Columns(3).ReadOnly = True
 
-            DGV_Utilisateurs.DataSource = ServiceFactory.Instance.CreateUtilisateurService().UsersListGet()
+            ' A copy each time: the grid's position on the service's own list would outlive a deleted user.
+            DGV_Utilisateurs.DataSource = ServiceFactory.Instance.CreateUtilisateurService().UsersListGet().ToList()
         Catch ex As Exception
             log.Error(ex)
             MsgBox(My.Resources.Messages.Alert_Uneerreurestsurvenuelorsduchargementdesutilisateurs, MsgBoxStyle.Critical)

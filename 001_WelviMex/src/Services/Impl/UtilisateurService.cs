@@ -17,9 +17,9 @@ namespace WelviMex.Services.Impl
         private const string SUPERUSER = "maintuser";
         private const string SUPERPASS = "SUPERPASS_PLACEHOLDER";
         private const string passWord = "CRED_KEY_PLACEHOLDER";
-        private const string credFile = @"Config\\Lasers.cred";
-        private const string credBackup = @"Config\\Backup\\Lasers.cred";
-        private const string backupDir = @"Config\\Backup";
+        private const string credFile = "Config/Lasers.cred";
+        private const string credBackup = "Config/Backup/Lasers.cred";
+        private const string backupDir = "Config/Backup";
         public SystemUser CurrentUser { get; private set ; }
         private readonly ILog log = LogManager.GetLogger(typeof(UtilisateurService));
         private IList<SystemUser> systemUsers = new List<SystemUser>();
