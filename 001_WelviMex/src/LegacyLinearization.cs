@@ -131,7 +131,7 @@ namespace WelviMex
             TextWriter logWriter;
             // The path is relative to the working directory and the log folder must already exist;
             // two runs in the same minute use the same file name.
-            logWriter = new StreamWriter(@"log\" + string.Format(isVal ? "Validation-{0}-{1}.csv" : "Etalonnage-{0}-{1}.csv", _head.TypeTete, DateTime.Now.ToString("yyyyMMddHHmm")));
+            logWriter = new StreamWriter("log/" + string.Format(isVal ? "Validation-{0}-{1}.csv" : "Etalonnage-{0}-{1}.csv", _head.TypeTete, DateTime.Now.ToString("yyyyMMddHHmm")));
             try
             {
                 if (!manu)
@@ -284,6 +284,8 @@ namespace WelviMex
 
         public void Chargement()
         {
+            // Without a saved file the head goes back to no linearization, not to an unsaved run.
+            Reset();
             var fullPath = Path.Combine(ServiceFactory.Instance.GetConfigurationService().ConfigFilePath, string.Format(ETAL_FILE_TEMPLATE, _head.RailAdr));
             if (File.Exists(fullPath))
             {
