@@ -120,7 +120,7 @@ Public Class IHM_ImportationSelectionFichier
             ' The phantom plan is parsed with a default source definition, from a path relative to
             ' the working directory.
             Dim _SourceDef As TPS.TpsSourceDefinition = New TPS.TpsSourceDefinition
-            Me.Traiter_Direct(My.Computer.FileSystem.ReadAllBytes("Config\\StaticPhantom.txt"), _SourceDef)
+            Me.Traiter_Direct(My.Computer.FileSystem.ReadAllBytes("Config/StaticPhantom.txt"), _SourceDef)
         Catch ex As Exception
             log.ErrorFormat("Ouvrir_StaticPhantom: {0}", ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Critical, My.Resources.Messages.Alert_Error)

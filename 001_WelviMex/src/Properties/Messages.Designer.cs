@@ -612,7 +612,7 @@ namespace WelviMex.Properties {
         }
         
         /// <summary>
-        ///   Recherche une chaîne localisée semblable à Deplacement {0} déplacement demandé : {1} deplacement final : {2}.
+        ///   Recherche une chaîne localisée semblable à Position atteinte.
         /// </summary>
         public static string Journal_DeplacementTete {
             get {
