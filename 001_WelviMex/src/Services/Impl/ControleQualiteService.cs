@@ -325,11 +325,12 @@ private const string EXTENSION = "Pdf";
             Font fontaxeRed = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.Red);
 
             Document doc = new Document();
+            FileStream pdfStream = null;
             try
             {
                 // If no log exists yet for today, GetHistoriqueOfDay throws below; the catch shows
                 // the error and the document is still closed in finally.
-                PdfWriter.GetInstance(doc, new FileStream(result, FileMode.Create));
+                PdfWriter.GetInstance(doc, pdfStream = new FileStream(result, FileMode.Create));
                 doc.Open();
                 doc.AddAuthor("Example Medical");
                 doc.AddCreationDate();
@@ -516,9 +517,10 @@ private const string EXTENSION = "Pdf";
             }
             finally
             {
-                // The Close call ends the document in iTextSharp. It runs even on failure, so the
-                // FileStream opened by PdfWriter is released.
+                // The Close call ends the document in iTextSharp but leaves the stream open, so it
+                // is released here; otherwise a second report of the day can't open the file.
                 doc.Close();
+                pdfStream?.Dispose();
             }
             return result;
         }
