@@ -531,7 +531,7 @@ namespace WelviMex.Properties {
         }
         
         /// <summary>
-        ///   Recherche une chaîne localisée semblable à erreur mapping colonnes #0.
+        ///   Recherche une chaîne localisée semblable à La configuration de la source TPS {0} est incorrecte.
         /// </summary>
         public static string Exception_TpsConfig {
             get {
@@ -540,7 +540,7 @@ namespace WelviMex.Properties {
         }
         
         /// <summary>
-        ///   Recherche une chaîne localisée semblable à erreur mapping colonnes #1.
+        ///   Recherche une chaîne localisée semblable à La source TPS n'a pas de nom.
         /// </summary>
         public static string Exception_TpsConfigName {
             get {
@@ -549,7 +549,7 @@ namespace WelviMex.Properties {
         }
         
         /// <summary>
-        ///   Recherche une chaîne localisée semblable à l&apos;envoi à permi, création d&apos;une liste de fichiers.
+        ///   Recherche une chaîne localisée semblable à Impossible de lister les fichiers de la source TPS : {0}.
         /// </summary>
         public static string Exception_TpsGetFileList {
             get {
@@ -558,7 +558,7 @@ namespace WelviMex.Properties {
         }
         
         /// <summary>
-        ///   Recherche une chaîne localisée semblable à toutes les etapes passés, construction du CSV.
+        ///   Recherche une chaîne localisée semblable à Impossible de lire le fichier {0} : {1}.
         /// </summary>
         public static string Exception_TpsRetrieveFile {
             get {
