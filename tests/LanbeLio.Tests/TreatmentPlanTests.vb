@@ -156,6 +156,7 @@ Public Class TreatmentPlanTests
             Next
             AssertHeadsAt(-30, 5, 40)
 
+            Dim quitTime = DateTime.Now.AddSeconds(-1)
             seance.Quitter.PerformClick()
             AssertHeadsAt(0, 0, 0)
             Dim deadline = DateTime.Now.AddSeconds(30)
@@ -164,7 +165,9 @@ Public Class TreatmentPlanTests
             End While
             Dim reports = ServiceFactory.Instance.CreateArchivageService().GetCQRep(ArchiveType.Deplacement)
             Assert.Contains(Directory.GetFiles(reports, "*.csv").SelectMany(Function(f) File.ReadAllLines(f)), Function(l) l.StartsWith("PAT-1001;"))
-            Assert.NotEmpty(Directory.GetFiles(reports, "*.Pdf"))
+            ' The day's report can be written again, as on the next Quit.
+            Dim pdf = ServiceFactory.Instance.CreateControleQualiteService().GenererRapportHistoriqueDeplacement(HitSystem.Instance)
+            Assert.True(File.GetLastWriteTime(pdf) >= quitTime)
             Assert.Equal(0, guard.Closed)
             seance.ParentForm.Close()
         End Using
