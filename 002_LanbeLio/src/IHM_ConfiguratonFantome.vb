@@ -88,7 +88,7 @@ Public Class IHM_ConfiguratonFantome
                     DGV_Tetes.Rows(rowIndex).Cells(7).Value = conf.LaserYaw
                     DGV_Tetes.Rows(rowIndex).Cells(7).ValueType = GetType(Double)
                     DGV_Tetes.Rows(rowIndex).Cells(8).Value = conf.Focus
-                    DGV_Tetes.Rows(rowIndex).Cells(8).ValueType = GetType(Integer)
+                    DGV_Tetes.Rows(rowIndex).Cells(8).ValueType = GetType(Double)
                 Else
                     DGV_Tetes.Rows(rowIndex).Cells(7).ReadOnly = True
                     DGV_Tetes.Rows(rowIndex).Cells(8).ReadOnly = True
@@ -118,7 +118,7 @@ Public Class IHM_ConfiguratonFantome
                 conf.CellsDist = DGV_Tetes.Rows(index).Cells(4).Value
                 conf.CellDeport = DGV_Tetes.Rows(index).Cells(5).Value
                 conf.LaserYaw = DGV_Tetes.Rows(index).Cells(7).Value
-                conf.Focus = CInt(DGV_Tetes.Rows(index).Cells(8).Value)
+                conf.Focus = DGV_Tetes.Rows(index).Cells(8).Value
                 index += 1
             Next
         Next
