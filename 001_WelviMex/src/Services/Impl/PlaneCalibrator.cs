@@ -850,7 +850,7 @@ public class PlaneCalibrator : IPlaneCalibrator
 
             string err = Messages.Exception_XImpossible;
             log.Error(head.TypeTete + " : " + err);
-            if (System.Windows.Forms.MessageBox.Show(err + errm, head.TypeTete, System.Windows.Forms.MessageBoxButtons.RetryCancel) == System.Windows.Forms.DialogResult.Retry)
+            if (System.Windows.Forms.MessageBox.Show(string.Format(err, errm), head.TypeTete, System.Windows.Forms.MessageBoxButtons.RetryCancel) == System.Windows.Forms.DialogResult.Retry)
             {
                 limitCnt=0;
                 return;
