@@ -6,27 +6,6 @@ Imports WelviMex.Services
 <Collection("started program")>
 Public Class CalibrationTests
 
-    ''' <summary>
-    ''' Closes each message box the screens show (as No/Cancel) and counts them.
-    ''' </summary>
-    Private Class DialogCloser
-        Implements IDisposable
-        Public Shown As Integer
-        Private ReadOnly timer As New Timer With {.Interval = 100}
-        Public Sub New()
-            AddHandler timer.Tick, Sub()
-                                       For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                           Shown += 1
-                                           f.Close()
-                                       Next
-                                   End Sub
-            timer.Start()
-        End Sub
-        Public Sub Dispose() Implements IDisposable.Dispose
-            timer.Dispose()
-        End Sub
-    End Class
-
     Private Shared Function Host(screen As Control) As Form
         Dim f As New Form With {.ClientSize = New Drawing.Size(1000, 800)}
         f.Controls.Add(screen)

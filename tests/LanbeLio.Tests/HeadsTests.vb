@@ -10,17 +10,10 @@ Imports WelviMex.Hardware
 ''' </summary>
 <Collection("started program")>
 Public Class HeadsTests
-    Private dialogs As Integer
+    Private closer As DialogCloser
 
     Private Sub WithMainWindow(body As Action(Of Form01_appli))
-        Dim closer As New Timer With {.Interval = 200}
-        AddHandler closer.Tick, Sub()
-                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                        dialogs += 1
-                                        f.Close()
-                                    Next
-                                End Sub
-        closer.Start()
+        closer = New DialogCloser()
         Dim main = StartedProgram.SignIn("maintuser", "SUPERPASS_PLACEHOLDER")
         Try
             body(main)
@@ -84,7 +77,7 @@ Public Class HeadsTests
             heads(5).Configure(71, "0")
             heads(5).LaserActif = CouleurLaser.ROUGE
         End Try
-        Assert.Equal(0, dialogs)
+        Assert.Equal(0, closer.Shown)
     End Sub
 
     <Fact>
@@ -105,7 +98,7 @@ Public Class HeadsTests
                 Assert.All(heads.Values, Sub(h) Assert.DoesNotContain(h.Translation, steppers))
                 Assert.False(main.Pict_Warning.Visible)
             End Sub)
-        Assert.Equal(0, dialogs)
+        Assert.Equal(0, closer.Shown)
     End Sub
 
     <Fact>
@@ -130,7 +123,7 @@ Public Class HeadsTests
                 Assert.All(heads, Sub(h) Assert.Equal(h.LaserActifInitial, h.LaserActif))
                 Assert.All(heads, Sub(h) Assert.Equal(h.GetCalibrationCourante().Tilt, h.TiltFromMotor))
             End Sub)
-        Assert.Equal(0, dialogs)
+        Assert.Equal(0, closer.Shown)
     End Sub
 
     <Fact>
@@ -146,7 +139,7 @@ Public Class HeadsTests
                 screen.CB_Translation.Checked = False
                 screen.CB_Rotation.Checked = True
                 buttons.B_DemarrerTest.PerformClick()
-                Assert.Equal(1, dialogs)
+                Assert.Equal(1, closer.Shown)
                 Assert.Equal(21, buttons.PB_Rotation.Value)
                 Assert.All(screen.ListUserControl, Sub(r) Assert.Equal({0, 0}, {r.TrackBarRotation.Value, r.LaserHeadSelect.RotationFromMotor}))
                 Dim csv = Directory.GetFiles("log", "HWTest-*.csv").OrderBy(Function(f) File.GetLastWriteTime(f)).Last()
@@ -156,7 +149,7 @@ Public Class HeadsTests
 
                 After(1500, Sub() buttons.B_ArreterTest.PerformClick())
                 buttons.btn_testContinu.PerformClick()
-                Assert.Equal(2, dialogs)
+                Assert.Equal(2, closer.Shown)
                 Assert.True(buttons.PB_Rail.Value > 0)
                 Assert.True(buttons.B_DemarrerTest.Enabled AndAlso screen.B_Quitter.Enabled)
                 screen.B_Quitter.PerformClick()
@@ -184,7 +177,7 @@ Public Class HeadsTests
                 screen.B_Quitter.PerformClick()
                 Assert.Empty(main.PanelBase.Controls.OfType(Of UserControlMonitoringContainer)())
             End Sub)
-        Assert.Equal(0, dialogs)
+        Assert.Equal(0, closer.Shown)
     End Sub
 
     <Fact>

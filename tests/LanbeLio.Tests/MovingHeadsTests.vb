@@ -122,16 +122,8 @@ Public Class MovingHeadsTests
     <Fact>
     Public Sub ReportMenusOpenTheFileDialogInTheirArchiveFolder()
         Dim main = StartedProgram.SignIn("maintuser", "SUPERPASS_PLACEHOLDER")
-        Dim titles As New List(Of String)
-        Dim closer As New Timer With {.Interval = 300}
-        AddHandler closer.Tick, Sub()
-                                    For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
-                                        titles.Add(dialog.Text)
-                                        dialog.Close()
-                                    Next
-                                End Sub
+        Dim closer As New DialogCloser()
         Try
-            closer.Start()
             Dim archives = ServiceFactory.Instance.CreateArchivageService()
             main.OpenQAReportDialog.FileName = IO.Path.GetFullPath(IO.Path.Combine(archives.GetCQRep(ArchiveType.Deplacement), "chosen.pdf"))
             main.CalibrationReportsToolStripMenuItem.PerformClick()
@@ -139,7 +131,7 @@ Public Class MovingHeadsTests
             Assert.Equal("", main.OpenQAReportDialog.FileName)
             main.MvtReportsToolStripMenuItem.PerformClick()
             Assert.Equal(archives.GetQADirectory(ArchiveType.Deplacement), main.OpenQAReportDialog.InitialDirectory)
-            Assert.Equal({"Open calibration Report", "Open movement Report"}, titles)
+            Assert.Equal({"Open calibration Report", "Open movement Report"}, closer.Titles)
         Finally
             closer.Dispose()
             SignOut(main)

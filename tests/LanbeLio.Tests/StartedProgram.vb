@@ -29,3 +29,27 @@ End Class
 Public Class StartedProgramCollection
     Implements ICollectionFixture(Of StartedProgram)
 End Class
+
+''' <summary>
+''' Closes each modal dialog the screens show (as No/Cancel), and counts them with their titles,
+''' so that a test never blocks on one.
+''' </summary>
+Public Class DialogCloser
+    Implements IDisposable
+    Public Shown As Integer
+    Public ReadOnly Titles As New List(Of String)
+    Private ReadOnly timer As New Timer With {.Interval = 100}
+    Public Sub New()
+        AddHandler timer.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                       Shown += 1
+                                       Titles.Add(f.Text)
+                                       f.Close()
+                                   Next
+                               End Sub
+        timer.Start()
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
+End Class

@@ -14,30 +14,6 @@ Imports WelviMex.TPS
 Public Class TreatmentPlanTests
 
     ''' <summary>
-    ''' Closes any modal dialog the code opens (errors go to MsgBox), so a broken path fails
-    ''' instead of blocking the run.
-    ''' </summary>
-    Private Class DialogGuard
-        Implements IDisposable
-        Private ReadOnly timer As New Timer With {.Interval = 300}
-        Public Closed As Integer
-
-        Public Sub New()
-            AddHandler timer.Tick, Sub()
-                                       For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                           Closed += 1
-                                           f.Close()
-                                       Next
-                                   End Sub
-            timer.Start()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            timer.Dispose()
-        End Sub
-    End Class
-
-    ''' <summary>
     ''' Picks the source and the file in the import dialog as a user does, then Open.
     ''' </summary>
     Private Shared Function ImportThroughDialog(sourceIndex As Integer, fileName As String) As RtPlan
@@ -77,9 +53,9 @@ Public Class TreatmentPlanTests
 
     <Fact>
     Public Sub FolderSourceOpensTheIniPlanThroughTheImportDialog()
-        Using guard As New DialogGuard()
+        Using guard As New DialogCloser()
             Dim plan = ImportThroughDialog(0, "ini_plan.txt")
-            Assert.Equal(0, guard.Closed)
+            Assert.Equal(0, guard.Shown)
             Assert.Equal({"PAT-1001", "Martin", "Claire"}, {plan.PlanPatient.TpsId, plan.PlanPatient.Name, plan.PlanPatient.FirstName})
             ' The shipped source reads dates day first.
             Assert.Equal(New DateTime(2024, 6, 5, 10, 30, 0), plan.PlanDate)
@@ -110,9 +86,9 @@ Public Class TreatmentPlanTests
                     Threading.Thread.Sleep(200)
                 End Try
             Next
-            Using guard As New DialogGuard()
+            Using guard As New DialogCloser()
                 Dim plan = ImportThroughDialog(1, "dtps_plan.txt")
-                Assert.Equal(0, guard.Closed)
+                Assert.Equal(0, guard.Shown)
                 Assert.Equal({"PAT-2002", "Durand", "Paul"}, {plan.PlanPatient.TpsId, plan.PlanPatient.Name, plan.PlanPatient.FirstName})
                 Assert.Equal(New DateTime(2024, 2, 14, 9, 15, 0), plan.PlanDate)
                 Dim iso = plan.FieldsList.Single().Positions.Single()
@@ -127,9 +103,9 @@ Public Class TreatmentPlanTests
 
     <Fact>
     Public Sub DirectFileOpensThePinnaclePlanWithoutTheDialog()
-        Using guard As New DialogGuard()
+        Using guard As New DialogCloser()
             Dim plan = OpenDirect("pinnacle_plan.txt")
-            Assert.Equal(0, guard.Closed)
+            Assert.Equal(0, guard.Shown)
             Assert.Equal({"PAT-3003", "Bernard", "Luc"}, {plan.PlanPatient.TpsId, plan.PlanPatient.Name, plan.PlanPatient.FirstName})
             Assert.Equal(New DateTime(1958, 7, 15), plan.PlanPatient.DateOfBirth.Value)
             Assert.Equal(New DateTime(2024, 3, 15, 14, 30, 0), plan.PlanDate)
@@ -139,7 +115,7 @@ Public Class TreatmentPlanTests
 
     <Fact>
     Public Sub AutomaticPlaybackReachesTheCheckedPositionsAndQuitReturnsToZero()
-        Using guard As New DialogGuard()
+        Using guard As New DialogCloser()
             Dim seance = ShowSession(OpenDirect("ini_plan.txt"))
             LanbeLio.My.MySettingsProperty.Settings.TPSTimer = 1
             ' P1 unchecked: the playback skips it.
@@ -168,14 +144,14 @@ Public Class TreatmentPlanTests
             ' The day's report can be written again, as on the next Quit.
             Dim pdf = ServiceFactory.Instance.CreateControleQualiteService().GenererRapportHistoriqueDeplacement(HitSystem.Instance)
             Assert.True(File.GetLastWriteTime(pdf) >= quitTime)
-            Assert.Equal(0, guard.Closed)
+            Assert.Equal(0, guard.Shown)
             seance.ParentForm.Close()
         End Using
     End Sub
 
     <Fact>
     Public Sub SemiAutomaticNextPreviousAndResetMoveTheHeads()
-        Using guard As New DialogGuard()
+        Using guard As New DialogCloser()
             Dim seance = ShowSession(OpenDirect("pinnacle_plan.txt"))
             seance.B_DemarrerSemiAutomatique.PerformClick()
             AssertHeadsAt(0, 0, 0)
@@ -189,14 +165,14 @@ Public Class TreatmentPlanTests
             seance.B_Arreter.PerformClick()
             seance.B_Reset.PerformClick()
             AssertHeadsAt(0, 0, 0)
-            Assert.Equal(0, guard.Closed)
+            Assert.Equal(0, guard.Shown)
             seance.ParentForm.Close()
         End Using
     End Sub
 
     <Fact>
     Public Sub StaticPhantomOpensInTheSessionScreen()
-        Using guard As New DialogGuard()
+        Using guard As New DialogCloser()
             Dim main = StartedProgram.SignIn("maintuser", "SUPERPASS_PLACEHOLDER")
             main.StaticPhantomToolStripMenuItem.PerformClick()
             Dim seance = main.PanelBase.Controls.OfType(Of UserControlDeroulementSeance)().Single()
@@ -204,7 +180,7 @@ Public Class TreatmentPlanTests
             Assert.Equal({1, 4}, seance.ChampsTreeView.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Nodes.Count))
             seance.Quitter.PerformClick()
             Assert.Empty(main.PanelBase.Controls.OfType(Of UserControlDeroulementSeance)())
-            Assert.Equal(0, guard.Closed)
+            Assert.Equal(0, guard.Shown)
             main.CloseSessionToolStripMenuItem.PerformClick()
             LanbeLio.My.MyProject.Forms.LoginForm1.Dispose()
         End Using
