@@ -142,9 +142,10 @@ Public Class IHM_ConfiguratonFantome
         DGV_Tetes.Columns(5).Visible = isAdmin
         DGV_Tetes.Columns(6).Visible = isAdmin
         ' The widths are logical units and are scaled to the current DPI.
-        Width = CInt(CreateGraphics().DpiX / 96 * IIf(isAdmin, 1071, 320))
-        DGV_Tetes.Width = CInt(CreateGraphics().DpiX / 96 * IIf(isAdmin, 559, 269))
-        GB_Tetes.Width = CInt(CreateGraphics().DpiX / 96 * IIf(isAdmin, 581, 291))
+        Dim dpiScale = CreateGraphics().DpiX / 96
+        Width = CInt(dpiScale * IIf(isAdmin, 1071, 320))
+        DGV_Tetes.Width = CInt(dpiScale * IIf(isAdmin, 559, 269))
+        GB_Tetes.Width = CInt(dpiScale * IIf(isAdmin, 581, 291))
         CenterToScreen()
         ' Filling the controls fires the change events, so the flag is cleared only after loading.
         HasContentChanged = False

@@ -15,8 +15,6 @@ namespace MidaTra;
 /// </summary>
 public class MidatraModules
 {
-    private const int E_TIMEOUT = -2147211452;
-
     public static MidatraModules Instance { get; } = new MidatraModules();
 
     private static ManagedAldetia? aldetiaRewrite;
@@ -77,6 +75,6 @@ public class MidatraModules
 
     public string DecodeError(int error)
     {
-        return error == E_TIMEOUT ? Messages.Timeout : string.Format("Error 0x{0:X8}", error);
+        return error == ZalvariaDeviceInterceptor.E_TIMEOUT ? Messages.Timeout : string.Format("Error 0x{0:X8}", error);
     }
 }

@@ -17,7 +17,7 @@ internal class ZalvariaDeviceInterceptor : IInterceptor
     /// <summary>
     /// Bus timeout: the drive did not answer.
     /// </summary>
-    private const int E_TIMEOUT = -2147211452;
+    internal const int E_TIMEOUT = -2147211452;
 
     /// <summary>
     /// Number of the last pings the live metrics are computed on.

@@ -75,9 +75,7 @@ private const string EXTENSION = "pdf";
             doc.AddTitle(Messages.CQ_Titre);
             doc.SetPageSize(PageSize.A4);
 
-            var logoPng = new MemoryStream();
-            Messages.Logo.Save(logoPng, System.Drawing.Imaging.ImageFormat.Png);
-            Image logo = Image.GetInstance(logoPng.ToArray());
+            Image logo = LogoImage();
             logo.ScaleToFit(98f, 32f);
             logo.Alignment = Image.TEXTWRAP;
             logo.IndentationRight = 10f;
@@ -222,6 +220,16 @@ private const string EXTENSION = "pdf";
         }
 
         /// <summary>
+        /// The logo of both reports, handed to iTextSharp as PNG bytes.
+        /// </summary>
+        private static Image LogoImage()
+        {
+            var logoPng = new MemoryStream();
+            Messages.Logo.Save(logoPng, System.Drawing.Imaging.ImageFormat.Png);
+            return Image.GetInstance(logoPng.ToArray());
+        }
+
+        /// <summary>
         /// Only the date part of dt goes into the name, so every entry for one day shares one file.
         /// Writer and reader must use the same format ("dd-MM-yyyy") or the report finds no log.
         /// </summary>
@@ -338,9 +346,7 @@ private const string EXTENSION = "pdf";
                 doc.AddTitle(Messages.CQ_Titre);
                 doc.SetPageSize(PageSize.A4);
 
-                var logoPng = new MemoryStream();
-            Messages.Logo.Save(logoPng, System.Drawing.Imaging.ImageFormat.Png);
-            Image logo = Image.GetInstance(logoPng.ToArray());
+                Image logo = LogoImage();
                 // The logo is scaled to 32x32, unlike 98x32 in the calibration report.
                 logo.ScaleToFit(32f, 32f);
                 logo.Alignment = Image.TEXTWRAP;
