@@ -32,18 +32,20 @@ End Class
 
 ''' <summary>
 ''' Closes each modal dialog the screens show (as No/Cancel), and counts them with their titles,
-''' so that a test never blocks on one.
+''' so that a test never blocks on one; Texts adds a message box's text (Mono's private field).
 ''' </summary>
 Public Class DialogCloser
     Implements IDisposable
     Public Shown As Integer
     Public ReadOnly Titles As New List(Of String)
+    Public ReadOnly Texts As New List(Of String)
     Private ReadOnly timer As New Timer With {.Interval = 100}
     Public Sub New()
         AddHandler timer.Tick, Sub()
                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                        Shown += 1
                                        Titles.Add(f.Text)
+                                       Texts.Add(f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
                                        f.Close()
                                    Next
                                End Sub

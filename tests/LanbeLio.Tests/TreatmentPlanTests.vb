@@ -55,7 +55,7 @@ Public Class TreatmentPlanTests
     Public Sub FolderSourceOpensTheIniPlanThroughTheImportDialog()
         Using guard As New DialogCloser()
             Dim plan = ImportThroughDialog(0, "ini_plan.txt")
-            Assert.Equal(0, guard.Shown)
+            Assert.Empty(guard.Texts)
             Assert.Equal({"PAT-1001", "Martin", "Claire"}, {plan.PlanPatient.TpsId, plan.PlanPatient.Name, plan.PlanPatient.FirstName})
             ' The shipped source reads dates day first.
             Assert.Equal(New DateTime(2024, 6, 5, 10, 30, 0), plan.PlanDate)
@@ -88,7 +88,7 @@ Public Class TreatmentPlanTests
             Next
             Using guard As New DialogCloser()
                 Dim plan = ImportThroughDialog(1, "dtps_plan.txt")
-                Assert.Equal(0, guard.Shown)
+                Assert.Empty(guard.Texts)
                 Assert.Equal({"PAT-2002", "Durand", "Paul"}, {plan.PlanPatient.TpsId, plan.PlanPatient.Name, plan.PlanPatient.FirstName})
                 Assert.Equal(New DateTime(2024, 2, 14, 9, 15, 0), plan.PlanDate)
                 Dim iso = plan.FieldsList.Single().Positions.Single()
@@ -105,7 +105,7 @@ Public Class TreatmentPlanTests
     Public Sub DirectFileOpensThePinnaclePlanWithoutTheDialog()
         Using guard As New DialogCloser()
             Dim plan = OpenDirect("pinnacle_plan.txt")
-            Assert.Equal(0, guard.Shown)
+            Assert.Empty(guard.Texts)
             Assert.Equal({"PAT-3003", "Bernard", "Luc"}, {plan.PlanPatient.TpsId, plan.PlanPatient.Name, plan.PlanPatient.FirstName})
             Assert.Equal(New DateTime(1958, 7, 15), plan.PlanPatient.DateOfBirth.Value)
             Assert.Equal(New DateTime(2024, 3, 15, 14, 30, 0), plan.PlanDate)
@@ -144,7 +144,7 @@ Public Class TreatmentPlanTests
             ' The day's report can be written again, as on the next Quit.
             Dim pdf = ServiceFactory.Instance.CreateControleQualiteService().GenererRapportHistoriqueDeplacement(HitSystem.Instance)
             Assert.True(File.GetLastWriteTime(pdf) >= quitTime)
-            Assert.Equal(0, guard.Shown)
+            Assert.Empty(guard.Texts)
             seance.ParentForm.Close()
         End Using
     End Sub
@@ -165,7 +165,7 @@ Public Class TreatmentPlanTests
             seance.B_Arreter.PerformClick()
             seance.B_Reset.PerformClick()
             AssertHeadsAt(0, 0, 0)
-            Assert.Equal(0, guard.Shown)
+            Assert.Empty(guard.Texts)
             seance.ParentForm.Close()
         End Using
     End Sub
@@ -180,7 +180,7 @@ Public Class TreatmentPlanTests
             Assert.Equal({1, 4}, seance.ChampsTreeView.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Nodes.Count))
             seance.Quitter.PerformClick()
             Assert.Empty(main.PanelBase.Controls.OfType(Of UserControlDeroulementSeance)())
-            Assert.Equal(0, guard.Shown)
+            Assert.Empty(guard.Texts)
             main.CloseSessionToolStripMenuItem.PerformClick()
             LanbeLio.My.MyProject.Forms.LoginForm1.Dispose()
         End Using
