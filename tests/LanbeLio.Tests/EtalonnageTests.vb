@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.Reflection
 Imports LanbeLio.My.Resources
 Imports WelviMex.BObjects
 Imports WelviMex.Hardware
@@ -11,31 +10,6 @@ Imports WelviMex.Services
 ''' </summary>
 <Collection("started program")>
 Public Class EtalonnageTests
-
-    ''' <summary>
-    ''' Answers Yes (or OK) to every message box the screens show and keeps their texts.
-    ''' </summary>
-    Private Class MessageAnswers
-        Implements IDisposable
-        Private ReadOnly answerTimer As New Timer() With {.Interval = 50}
-        Public ReadOnly Texts As New List(Of String)
-
-        Public Sub New()
-            AddHandler answerTimer.Tick, AddressOf Answer
-            answerTimer.Start()
-        End Sub
-
-        Private Sub Answer(sender As Object, e As EventArgs)
-            For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                Texts.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
-                box.DialogResult = If(box.Controls.OfType(Of Button)().Count() > 1, DialogResult.Yes, DialogResult.OK)
-            Next
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            answerTimer.Dispose()
-        End Sub
-    End Class
 
     Private Shared Sub CleanUp(head As ILaserHead, csvBefore As String())
         For Each file In IO.Directory.GetFiles("Config", $"AxisCalib_{head.RailAdr}.cfg*").Concat(IO.Directory.GetFiles("log", "*.csv").Except(csvBefore))
@@ -50,7 +24,7 @@ Public Class EtalonnageTests
         Dim head = HitSystem.Instance.TetesMap(1)
         Dim csvBefore = IO.Directory.CreateDirectory("log").GetFiles("*.csv").Select(Function(f) f.FullName).ToArray()
         Try
-            Using answers As New MessageAnswers()
+            Using answers As New DialogCloser(answerYes:=True)
                 Dim screen As New IHM_EtalonnageManuel() With {.LaserHeadAssocie = head}
                 screen.Show()
                 screen.TB_nbrePoint.Text = "2"
@@ -91,7 +65,7 @@ Public Class EtalonnageTests
         Dim head = HitSystem.Instance.TetesMap(5)
         Dim csvBefore = IO.Directory.CreateDirectory("log").GetFiles("*.csv").Select(Function(f) f.FullName).ToArray()
         Try
-            Using answers As New MessageAnswers()
+            Using answers As New DialogCloser(answerYes:=True)
                 Dim screen As New IHM_AjouterEtalonnage() With {.LaserHeadAssocie = head}
                 screen.Show()
                 screen.TB_NB_Points.Text = "6"

@@ -31,22 +31,27 @@ Public Class StartedProgramCollection
 End Class
 
 ''' <summary>
-''' Closes each modal dialog the screens show (as No/Cancel), and counts them with their titles,
-''' so that a test never blocks on one; Texts adds a message box's text (Mono's private field).
+''' Closes each modal dialog the screens show, as No/Cancel or, with answerYes, as Yes (OK for a
+''' one-button box), so that a test never blocks on one. It counts them with their titles, and
+''' Texts keeps each message box's text (Mono's private field; Nothing for other dialogs).
 ''' </summary>
 Public Class DialogCloser
     Implements IDisposable
     Public Shown As Integer
     Public ReadOnly Titles As New List(Of String)
     Public ReadOnly Texts As New List(Of String)
-    Private ReadOnly timer As New Timer With {.Interval = 100}
-    Public Sub New()
+    Private ReadOnly timer As New Timer With {.Interval = 50}
+    Public Sub New(Optional answerYes As Boolean = False)
         AddHandler timer.Tick, Sub()
                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                        Shown += 1
                                        Titles.Add(f.Text)
-                                       Texts.Add(f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
-                                       f.Close()
+                                       Texts.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
+                                       If answerYes Then
+                                           f.DialogResult = If(f.Controls.OfType(Of Button)().Count() > 1, DialogResult.Yes, DialogResult.OK)
+                                       Else
+                                           f.Close()
+                                       End If
                                    Next
                                End Sub
         timer.Start()

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.IO.Compression
-Imports System.Reflection
 Imports LanbeLio.My.Resources
 Imports WelviMex.BObjects
 Imports WelviMex.Services
@@ -16,20 +15,10 @@ Public Class UsersTests
     ''' Runs the action, answers Yes to each message box it shows and returns their texts.
     ''' </summary>
     Private Shared Function BoxesShownBy(action As Action) As List(Of String)
-        Dim texts As New List(Of String)
-        Dim seen As New HashSet(Of Form)
-        Using closer As New Timer() With {.Interval = 50}
-            AddHandler closer.Tick,
-                Sub()
-                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                        If seen.Add(box) Then texts.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
-                        If box.Visible Then box.DialogResult = DialogResult.Yes
-                    Next
-                End Sub
-            closer.Start()
+        Using closer As New DialogCloser(answerYes:=True)
             action()
+            Return closer.Texts
         End Using
-        Return texts
     End Function
 
     ''' <summary>
