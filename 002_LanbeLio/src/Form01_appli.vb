@@ -933,8 +933,12 @@ Public Class Form01_appli
 
     Private Sub OpenReportDialog_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles OpenQAReportDialog.FileOk
         Try
-            ' Attempt to open the file in the default application
-            Process.Start(New ProcessStartInfo(OpenQAReportDialog.FileName) With {.UseShellExecute = True})
+            ' Attempt to open the file in the default application (on Unix, through the desktop's opener xdg-open)
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                Process.Start(New ProcessStartInfo("xdg-open", """" & OpenQAReportDialog.FileName & """") With {.UseShellExecute = False})
+            Else
+                Process.Start(New ProcessStartInfo(OpenQAReportDialog.FileName) With {.UseShellExecute = True})
+            End If
         Catch
             MsgBox(String.Format(My.Resources.Messages.Alert_ErreurOuvertureFichier, OpenQAReportDialog.FileName), vbApplicationModal)
         End Try

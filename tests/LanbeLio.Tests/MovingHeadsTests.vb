@@ -120,7 +120,7 @@ Public Class MovingHeadsTests
     End Sub
 
     <Fact>
-    Public Sub ReportMenusOpenTheFileDialogInTheirArchiveFolder()
+    Public Sub ReportMenusOpenTheFileDialogInTheirArchiveFolderAndHandTheChosenReportToTheOpener()
         Dim main = StartedProgram.SignIn("maintuser", "SUPERPASS_PLACEHOLDER")
         Dim closer As New DialogCloser()
         Try
@@ -132,6 +132,32 @@ Public Class MovingHeadsTests
             main.MvtReportsToolStripMenuItem.PerformClick()
             Assert.Equal(archives.GetQADirectory(ArchiveType.Deplacement), main.OpenQAReportDialog.InitialDirectory)
             Assert.Equal({"Open calibration Report", "Open movement Report"}, closer.Titles)
+
+            ' A report chosen in the dialog goes to the desktop's opener: a script first on PATH records its argument.
+            Dim report = IO.Path.GetFullPath(IO.Path.Combine(archives.GetCQRep(ArchiveType.Deplacement), "chosen report.pdf"))
+            IO.File.WriteAllText(report, "")
+            Dim opener = IO.Directory.CreateDirectory("opener").FullName
+            Dim opened = IO.Path.Combine(opener, "opened")
+            IO.File.Delete(opened)
+            IO.File.WriteAllText(IO.Path.Combine(opener, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & opened & """" & vbLf)
+            Process.Start("chmod", "+x """ & opener & "/xdg-open""").WaitForExit()
+            Environment.SetEnvironmentVariable("PATH", opener & ":" & Environment.GetEnvironmentVariable("PATH"))
+            closer.Dispose()
+            Dim chooser As New Timer With {.Interval = 50}
+            AddHandler chooser.Tick, Sub()
+                                         chooser.Dispose()
+                                         closer = New DialogCloser()
+                                         Dim dialogField = Function(name As String) GetType(FileDialog).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main.OpenQAReportDialog)
+                                         dialogField("fileNameComboBox").Text = report
+                                         dialogField("openSaveButton").PerformClick()
+                                     End Sub
+            chooser.Start()
+            main.MvtReportsToolStripMenuItem.PerformClick()
+            Dim waited = Stopwatch.StartNew()
+            While Not IO.File.Exists(opened) AndAlso waited.Elapsed.TotalSeconds < 10
+                Threading.Thread.Sleep(50)
+            End While
+            Assert.Equal(report, IO.File.ReadAllText(opened).TrimEnd())
         Finally
             closer.Dispose()
             SignOut(main)
