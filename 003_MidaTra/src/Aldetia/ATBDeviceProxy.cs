@@ -61,13 +61,9 @@ public class ATBDeviceProxy : IZalvariaDevice, ISDRVDevice, IATBDevice, ISDRVTra
         return device.Execute(command, ref pDataIn);
     }
 
-    /// <summary>
-    /// Forwards to ExecuteLL with extra data fixed at 0; pExtraIn is neither read nor written, so
-    /// its caller value is left as it was.
-    /// </summary>
     public int ExecuteLE(byte command, int dataIn, [System.Runtime.InteropServices.Optional, System.Runtime.InteropServices.DefaultParameterValue(0)] ref int pExtraIn)
     {
-        return device.ExecuteLL(command, dataIn, 0);
+        return device.ExecuteLE(command, dataIn, ref pExtraIn);
     }
 
     public int ExecuteLL(byte command, int dataIn, int extraIn)

@@ -149,11 +149,11 @@ namespace MidaTra.AldetiaRewrite
             try
             {
                 int response = 0;
-                // Failures are swallowed here, so a failed trigger gives no sign to the caller.
                 sensor.ExecuteLE((byte)1, Triggers, ref response);
             }
-            catch (System.Exception)
+            catch (System.Exception e)
             {
+                log.Warn("TrigThreeSensors failed", e);
             }
         }
 
@@ -632,8 +632,8 @@ namespace MidaTra.AldetiaRewrite
         private string DecodeError(COMException e)
         {
             var result = this.DecodeError(e.ErrorCode);
-            // Only messages starting with "Error 0x" are passed on to the module-level decoder.
-            if (result.StartsWith("Error 0x"))
+            // Codes this decoder doesn't know are passed on to the module-level decoder.
+            if (result.StartsWith("System error"))
             {
                 result = MidatraModules.Instance.DecodeError(e.ErrorCode);
             }

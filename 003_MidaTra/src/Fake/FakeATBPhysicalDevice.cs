@@ -622,6 +622,8 @@ namespace MidaTra.Fake
                 return;
             if (disposing)
             {
+                // The motor thread writes the status block, so it is stopped before the block is freed.
+                motor.Stop();
                 // Each pointer is zeroed after freeing, so a repeated pass cannot free it twice.
                 // Memory is released only when disposing is true.
                 if((nint)status!=IntPtr.Zero)
