@@ -76,6 +76,8 @@ Public Class TreatmentPlanTests
         Dim source = TpsSourceFactory.Instance.CreateTpsSource(New TpsSourceDefinition With {
             .SourceName = "PlansFTP", .SourceType = TPSSourceTypeEnum.FTP, .ServerName = "127.0.0.1", .ServerPort = portNumber, .Directory = "TPS", .DateFormat = "DD/MM"})
         HitSystem.Instance.AddTpsSource(source)
+        Dim tps = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TPS")
+        File.Copy(Path.Combine(tps, "dtps_plan.txt"), Path.Combine(tps, "dtps plan copy.txt"), True)
         Try
             For i = 1 To 50
                 Try
@@ -93,8 +95,11 @@ Public Class TreatmentPlanTests
                 Assert.Equal(New DateTime(2024, 2, 14, 9, 15, 0), plan.PlanDate)
                 Dim iso = plan.FieldsList.Single().Positions.Single()
                 Assert.Equal({12.5, -8.0, 20.0}, {iso.XCoordinate, iso.YCoordinate, iso.ZCoordinate})
+                ' A name with spaces is listed whole and downloads.
+                Assert.Equal("PAT-2002", ImportThroughDialog(1, "dtps plan copy.txt").PlanPatient.TpsId)
             End Using
         Finally
+            File.Delete(Path.Combine(tps, "dtps plan copy.txt"))
             HitSystem.Instance.TpsSources.Remove(source)
             server.Kill()
             server.WaitForExit()

@@ -68,6 +68,31 @@ public class MovingHeadsTests
     }
 
     [Fact]
+    public void AnAxisWhoseHeadsDisagreeOrAreOfflineReadsTheSentinelAndGivesNoOrigin()
+    {
+        var head = system.TetesX[1];
+        try
+        {
+            service.Deplacement(new Position(20, -15, 30), null);
+            service.SetLaserOrigin(system);
+            head.SetTranslationAxisTarget(new Position(25, 0, 0));
+            system.RunControl();
+            Assert.Equal(service.AxisNotOnLine, service.getCurrentPosition(AxeEnum.X));
+
+            head.StatutTete = StatutTeteEnum.Offline;
+            InFrame("xYz", () => Assert.Equal(service.AxisNotOnLine, service.getCurrentPosition(head)));
+            Assert.Throws<DeplacementException>(() => service.SetLaserOrigin(system));
+            Assert.Equal("CT", service.GetLaserOrigin(system));
+        }
+        finally
+        {
+            head.StatutTete = StatutTeteEnum.Online;
+            service.ResetLaserOrigin();
+            service.Deplacement(new Position(0, 0, 0), null);
+        }
+    }
+
+    [Fact]
     public void LimitsFitEveryHeadOfTheAxisMirrorOnInvertedAxesAndAMoveBeyondThemIsRefused()
     {
         foreach (AxeEnum axe in new[] { AxeEnum.X, AxeEnum.Y, AxeEnum.Z })

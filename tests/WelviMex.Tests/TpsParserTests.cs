@@ -59,6 +59,13 @@ public class TpsParserTests
     }
 
     [Fact]
+    public void TheTitleOfAnIniPositionIsOptional()
+    {
+        var position = Parse(Ini("ID=7\nName=Doe", "1, 2, 3")).FieldsList.Single().Positions.Single();
+        Assert.Equal((1.0, 2.0, 3.0, ""), (position.XCoordinate, position.YCoordinate, position.ZCoordinate, position.Comment));
+    }
+
+    [Fact]
     public void ConversionErrorAndOtherHeaderShowTheTpsMessage()
     {
         Assert.Equal("Field F2 lost", Assert.Throws<TpsException>(() => Parse("[General]\nConverror=Field F2 lost\n" + Ini("ID=7\nName=Doe"))).Message);

@@ -85,15 +85,14 @@ namespace WelviMex.Hardware
 
             // Otherwise each FTDI device listed in the registry is tried in turn until one
             // connects.
-            var enumroot = Registry.LocalMachine.OpenSubKey(@"SYSTEM\CurrentControlSet\Enum\FTDIBUS");
+            using var enumroot = Registry.LocalMachine.OpenSubKey(@"SYSTEM\CurrentControlSet\Enum\FTDIBUS");
             string displayname = "undefined";
             if (enumroot != null && enumroot.SubKeyCount > 0)
                 for (int icount = 0; !IsOnline && icount < enumroot.SubKeyCount; icount++)
                 {
-                    var subkey = enumroot.OpenSubKey(enumroot.GetSubKeyNames()[icount] + @"\0000\Device Parameters");
-                    if (subkey != null)
+                    using var subkey = enumroot.OpenSubKey(enumroot.GetSubKeyNames()[icount] + @"\0000\Device Parameters");
+                    if (subkey?.GetValue("PortName") != null)
                     {
-                        // Throws if a Device Parameters key has no PortName value.
                         displayname = subkey.GetValue("PortName").ToString();
                         try
                         {

@@ -119,9 +119,9 @@ namespace WelviMex.TPS
 
         string GetFtpTextResponse(FtpWebRequest ftp)
         {
-            FtpWebResponse response = (FtpWebResponse)ftp.GetResponse();
+            using FtpWebResponse response = (FtpWebResponse)ftp.GetResponse();
             Stream responseStream = response.GetResponseStream();
-            StreamReader reader = new StreamReader(responseStream, Encoding.ASCII);
+            using StreamReader reader = new StreamReader(responseStream, Encoding.ASCII);
 
             string res = reader.ReadToEnd();
 
@@ -348,12 +348,12 @@ namespace WelviMex.TPS
         /// <summary>
         /// Returns the widths of the date, time and size columns, measured from the end of the
         /// line. Example: "03-07-18  01:04PM   123 a.tps" gives widths 10, 7 and the size text up
-        /// to the name. A file name containing spaces keeps only its last word in the name column.
+        /// to the name. The name is all that follows the size column, spaces included.
         /// </summary>
         internal int[] GuessFieldsSizeFromWindowsStyleRecord(string firstLine)
         {
             int len = firstLine.Length;
-            var filenameMatch = Regex.Match(firstLine, @"(\S+)$");
+            var filenameMatch = Regex.Match(firstLine, @"(?<=^\S+\s+\S+\s+\S+\s+)\S.*$");
             var sizeMatch = Regex.Match(firstLine.Substring(0, len - filenameMatch.Length), "(\\d+\\s*)$");
             var dateMatch = Regex.Match(firstLine, @"^\d{2}[-/]\d{2}[-/]\d{2}(\d{2})? *");
             var timeMatch = Regex.Match(firstLine.Substring(dateMatch.Length), @"^\d{2}:\d{2}(AM|PM)?");
@@ -371,12 +371,13 @@ namespace WelviMex.TPS
 
         /// <summary>
         /// Returns the widths of the prefix (flags, links, owner, group), size and date columns,
-        /// working backwards from the name. The date is "Mon dd hh:mm" or "Mon dd yyyy".
+        /// working backwards from the name, which is all that follows the date, spaces included. The
+        /// date is "Mon dd hh:mm" or "Mon dd yyyy".
         /// </summary>
         internal int[] GuessFieldsSizeFromUnixStyleRecord(string firstLine)
         {
             int len = firstLine.Length;
-            var filenameMatch = Regex.Match(firstLine, @"(\S+)$");
+            var filenameMatch = Regex.Match(firstLine, @"(?<=\d\s+[A-Za-z]\S*\s+\d{1,2}\s+(\d{4}|\d{1,2}:\d{2})\s+)\S.*$");
             var dateMatch = Regex.Match(firstLine.Substring(0, len - filenameMatch.Length), @"(\S+\s+\d+\s+\d+(:\d+)?\s*)$");
             var sizeMatch = Regex.Match(firstLine.Substring(0, len - filenameMatch.Length - dateMatch.Length), @"(\d+\s*)$");
             if (filenameMatch.Success && dateMatch.Success && sizeMatch.Success)

@@ -80,7 +80,7 @@ namespace WelviMex.TPSFileFormat
                 // coordinate becomes 0 with a warning but is still added.
                 do
                 {
-                    string line = steamReader.ReadLine();
+                    string line = steamReader.ReadLine() ?? string.Empty;
                     string[] tabTxt = line.Split(",".ToCharArray());
                     if (tabTxt.Length == 3)
                     {

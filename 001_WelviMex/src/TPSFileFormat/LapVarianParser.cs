@@ -252,8 +252,8 @@ private IList<Field> ExtraireDonneesPoints(IList<TpsSection> enregistrements, st
 private Position ConstruitPosition(string contenu, string type_position, string referentiel)
 {
     // Numbers are read with invariant-style decimals, so a comma always separates fields. For
-    // "1.5, 2, 3, P1" the title is "P1"; with five parts the title is the fifth part. Fewer than
-    // four parts throws.
+    // "1.5, 2, 3, P1" the title is "P1"; with five parts the title is the fifth part, and with
+    // three parts there is none.
     var parts = contenu.Trim().Split(",".ToCharArray());
     Position laserTargetPoint = new Position()
     {
@@ -261,7 +261,7 @@ private Position ConstruitPosition(string contenu, string type_position, string 
         XCoordinate = Convert.ToDouble(parts[0].Trim(), CultureInfo.GetCultureInfo("en")),
         YCoordinate = Convert.ToDouble(parts[1].Trim(), CultureInfo.GetCultureInfo("en")),
         ZCoordinate = Convert.ToDouble(parts[2].Trim(), CultureInfo.GetCultureInfo("en")),
-        Comment = parts.Length ==5 ? parts[4].Trim().Cleaner() :parts[3].Trim().Cleaner()
+        Comment = parts.Length ==5 ? parts[4].Trim().Cleaner() : parts.Length == 3 ? string.Empty : parts[3].Trim().Cleaner()
     };
 
     // Sometimes, titles are comprissed between "" though they shouldn't be, so we do remove them

@@ -172,7 +172,7 @@ namespace WelviMex.Services.Impl
 
         /// <summary>
         /// Averages all heads of the axis. Returns the offline sentinel as soon as one head is
-        /// offline. An axis with no heads reads 0, minus the origin.
+        /// offline or the heads disagree. An axis with no heads reads 0, minus the origin.
         /// </summary>
         private Double getCurrentPosition(String referentiel, AxeEnum axe)
         {
@@ -203,7 +203,7 @@ namespace WelviMex.Services.Impl
                 }
                 else
                 {
-                    value = 9999;
+                    return AxisNotOnLine;
                 }
             }
             return value - getOriginXYZ(axePosition);
@@ -216,15 +216,15 @@ namespace WelviMex.Services.Impl
         }
 
         /// <summary>
-        /// Single-head position in the current frame, sign-flipped when the IEC axis is inverted.
-        /// The displaced origin is not applied here.
+        /// Single-head position in the current frame, sign-flipped when the IEC axis is inverted;
+        /// the offline sentinel is returned as is. The displaced origin is not applied here.
         /// </summary>
         public Double getCurrentPosition(ILaserHead laserHead)
         {
             Position laserPosition = GetIECAxisPosition(HitSystem.Instance.CoordinateSystem, laserHead.IEC61217Axe);
 
             Double result = getCurrentIECPosition(laserHead);
-            if (!isIECInverted(laserPosition))
+            if (!isIECInverted(laserPosition) || result == AxisNotOnLine)
             {
                 return result;
             }
@@ -273,16 +273,20 @@ namespace WelviMex.Services.Impl
 
         /// <summary>
         /// The origin is reset first, so the XYZ readings below are raw positions and not relative
-        /// to the previous origin.
+        /// to the previous origin. If a head is offline or the heads disagree, the origin stays
+        /// reset and a DeplacementException is thrown.
         /// </summary>
         public void SetLaserOrigin(IHitSystem systemZalvaria)
         {
             ResetLaserOrigin();
-            // If a head is offline or the heads disagree, a sentinel value becomes the stored
-            // origin.
             laserDisplacedOrigin.XCoordinate = getCurrentPosition("XYZ", AxeEnum.X);
             laserDisplacedOrigin.YCoordinate = getCurrentPosition("XYZ", AxeEnum.Y);
             laserDisplacedOrigin.ZCoordinate = getCurrentPosition("XYZ", AxeEnum.Z);
+            if (new[] { laserDisplacedOrigin.XCoordinate, laserDisplacedOrigin.YCoordinate, laserDisplacedOrigin.ZCoordinate }.Contains(AxisNotOnLine))
+            {
+                ResetLaserOrigin();
+                throw new DeplacementException(new List<String> { Messages.Journal_AtLeastOneAxisOffLine });
+            }
         }
 
         public void ResetLaserOrigin()

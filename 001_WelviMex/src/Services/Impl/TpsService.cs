@@ -47,9 +47,8 @@ internal class TpsService: ITpsService
             // liste des parser a appliquer sur les autres lp
             using (StreamReader getline = new(new MemoryStream(contenuFichier), Encoding.UTF8))
             {
-                // Other formats are told apart by the first line. ReadLine returns null on empty
-                // content, so Trim would throw here.
-                string buffer = getline.ReadLine().Trim();
+                // Other formats are told apart by the first line; empty content is an unknown format.
+                string buffer = getline.ReadLine()?.Trim() ?? throw new TpsException("Unknown file format.");
 
                 // test si syngo RT en fonction du header
                 if (buffer.Contains("!DTPS"))
