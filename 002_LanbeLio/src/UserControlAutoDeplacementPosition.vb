@@ -77,16 +77,15 @@ Public Class UserControlAutoDeplacementPosition
     Private Sub PictureBox1_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
         Dim bInv() as boolean = {false, false, false}
         ' Each refpos coordinate is expected to be +1, +2 or +3, possibly negated; a negative one
-        ' marks a reversed arrow. A value whose magnitude is outside 1..3 makes the bInv index go
-        ' out of range.
+        ' marks that axis's arrow as reversed.
         If refpos.XCoordinate < 0 Then
-            bInv(Abs(CInt(refpos.XCoordinate))-1) = True
+            bInv(0) = True
         End If
         If refpos.YCoordinate < 0 Then
-            bInv(Abs(CInt(refpos.YCoordinate))-1) = True
+            bInv(1) = True
         End If
         If refpos.ZCoordinate < 0 Then
-            bInv(Abs(CInt(refpos.ZCoordinate))-1) = True
+            bInv(2) = True
         End If
         DrawArrow(e, "X", CInt(refpos.XCoordinate), bInv(0))
         DrawArrow(e, "Y", CInt(refpos.YCoordinate), bInv(1))
@@ -106,9 +105,9 @@ Public Class UserControlAutoDeplacementPosition
         ' each coordinate tells which screen arrow an axis maps to and its sign.
         refpos = pos.ToIec61217
         Cursor = Cursors.WaitCursor
-        ' Surveillance is paused for the whole homing move and restarted only after the labels are
-        ' refilled.
-        Form01_appli.SurveillanceStop()
+        ' Surveillance is paused and the buttons disabled for the whole homing move; both are
+        ' restored only after the labels are refilled.
+        PrepareToMove()
         Try
             DeplacementService.Deplacement(New Position(0,0,0), AddressOf DeplacementProgress)
         Catch ex As Exception
@@ -117,7 +116,7 @@ Public Class UserControlAutoDeplacementPosition
         End Try
         FillConsigneCurent()
         FillConsigneMinMax()
-        Form01_appli.SurveillanceStart()
+        AfterMove()
         Cursor = Cursors.Default
     End Sub
 
@@ -262,7 +261,7 @@ Public Class UserControlAutoDeplacementPosition
         ' The report is started before the homing move, so both run at the same time.
         BackgroundWorker1.RunWorkerAsync()
 
-        Form01_appli.SurveillanceStop()
+        PrepareToMove()
 
         Try
             DeplacementService.Deplacement(New Position(0, 0, 0), AddressOf DeplacementProgress)

@@ -113,13 +113,15 @@ Public Class UserControlAutoTest
     Public Sub InitTrackBars()
         Try
             ' Bounds must be set first so the range checks below compare against this head's
-            ' limits. A HardwareException silently stops the remaining steps, leaving later axes
-            ' showing older values.
+            ' limits. A HardwareException stops the remaining steps, leaving later axes showing
+            ' older values, and is shown to the user.
             InitBornes()
             InitPositionsRail()
             InitPositionsTeta()
             InitPositionsPhi()
         Catch ex As HardwareException
+            log.ErrorFormat("InitTrackBars: {0}", ex.Message)
+            AfficheMsg(ex.Message, MsgBoxStyle.Critical, My.Resources.Messages.Alert_Error)
         End Try
     End Sub
 End Class

@@ -45,11 +45,12 @@ Public Class UserControlCalibrationAutomatiqueContainer
         InitializeComponent()
 
         _objectTete = objectTete
-        ' At most one head is taken out here: the first that reports it is not auto-calibrable.
-        ' The list is the caller's own object, so the caller sees the removal too.
+        ' Every head that reports it is not auto-calibrable is taken out here. The list is the
+        ' caller's own object, so the caller sees the removal too.
         Dim mesTeteCalibrableAuto As IEnumerable(Of ILaserHead) = _objectTete.Where(Function(o) Not o.IsCalibrableAuto())
-        Dim tete As ILaserHead = mesTeteCalibrableAuto.Select(Function(o) o).FirstOrDefault()
-        _objectTete.Remove(tete)
+        For Each tete As ILaserHead In mesTeteCalibrableAuto.ToList()
+            _objectTete.Remove(tete)
+        Next
 
         _dsen = New PointPairList
         _dsenR = New PointPairList

@@ -166,15 +166,15 @@ Public Class UserControlCalibrationManuelle
             res = False
         Finally
             Form01_appli.SurveillanceStart()
+            ' In Finally, so the panel is usable again whatever the move throws.
+            InitPositions()
+
+            For Each ctrl As Control In Me.Controls
+                ctrl.Enabled = True
+            Next
+
+            Me.Cursor = Cursors.Default
         End Try
-
-        InitPositions()
-
-        For Each ctrl As Control In Me.Controls
-            ctrl.Enabled = True
-        Next
-
-        Me.Cursor = Cursors.Default
 
         Return res
     End Function
@@ -283,9 +283,9 @@ Public Class UserControlCalibrationManuelle
     Private Sub PosActuelTranslation_Click(sender As Object, e As EventArgs) Handles PosActuelTranslation.Click
 
         Try
-            ' Unlike tilt and rotation, the translation target is not clamped. The limit labels
-            ' are coloured by the sign of the target, so step -50 from 20 gives -30 and turns the
-            ' minimum red. A target of exactly 0 leaves the colours as they were.
+            ' Unlike tilt and rotation, the translation target is clamped by the stepper, and
+            ' MouvementTete returns True only when it was. The sign of the target then tells which
+            ' limit was reached; a plain move leaves both limits black.
             Dim pos As Double = consigne + _laserHeadSelected.XFromMotor
             If MouvementTete(_laserHeadSelected, TypeMoteurEnum.RailX, pos) Then
                 If pos < 0 Then

@@ -21,19 +21,19 @@ Public Class UserControlInstallation
     End Property
 
     Private Sub RB_Rouge_CheckedChanged(sender As Object, e As EventArgs) Handles RB_Rouge.CheckedChanged
-        LaserHeadSelect.LaserActif = 4
+        If RB_Rouge.Checked Then LaserHeadSelect.LaserActif = 4
     End Sub
 
     Private Sub RB_Vert_CheckedChanged(sender As Object, e As EventArgs) Handles RB_Vert.CheckedChanged
-        LaserHeadSelect.LaserActif = 2
+        If RB_Vert.Checked Then LaserHeadSelect.LaserActif = 2
     End Sub
 
     Private Sub RB_RougeVert_CheckedChanged(sender As Object, e As EventArgs) Handles RB_RougeVert.CheckedChanged
-        LaserHeadSelect.LaserActif = 6
+        If RB_RougeVert.Checked Then LaserHeadSelect.LaserActif = 6
     End Sub
 
     Private Sub RB_Eteint_CheckedChanged(sender As Object, e As EventArgs) Handles RB_Eteint.CheckedChanged
-        LaserHeadSelect.LaserActif = 0
+        If RB_Eteint.Checked Then LaserHeadSelect.LaserActif = 0
     End Sub
 
     ''' <summary>

@@ -351,7 +351,7 @@ Public Class UserControlTestPositionsContainer
             TeteIncluded.AddRange(DeplacementService.GetTetes(HitSystem.Instance, HitSystem.Instance.CoordinateSystem, AxeEnum.Y))
             AddtoList(TeteIncluded, AxeEnum.Y)
         Else
-            DeleteTeteFromList(DeplacementService.GetTetes(HitSystem.Instance, HitSystem.Instance.CoordinateSystem, AxeEnum.Y).ToList, AxeEnum.X)
+            DeleteTeteFromList(DeplacementService.GetTetes(HitSystem.Instance, HitSystem.Instance.CoordinateSystem, AxeEnum.Y).ToList, AxeEnum.Y)
         End If
         FillHeadList()
     End Sub
@@ -374,10 +374,10 @@ Public Class UserControlTestPositionsContainer
         For Each tete As ILaserHead In toDelete
             _listeTete.Remove(tete)
             ' Exit For is required: removing from _listeNomTete while enumerating it would throw
-            ' on the next step. Only the first name containing TypeTete is removed, matched by
-            ' substring.
+            ' on the next step. Only the first name built by AddtoList for this head and axis is
+            ' removed.
             For Each nom As String In _listeNomTete
-                If nom.Contains(tete.TypeTete) Then
+                If nom = tete.TypeTete & " (" & axes.ToString & ") " Then
                     _listeNomTete.Remove(nom)
                     Exit For
                 End If
@@ -388,8 +388,8 @@ Public Class UserControlTestPositionsContainer
     Private Sub AddtoList(listeNoms As List(Of WelviMex.Hardware.ILaserHead), axes As AxeEnum)
         _listeTete.AddRange(listeNoms)
         For Each te As ILaserHead In listeNoms
-            ' A head of type T on axis Y is listed as "T (Y) ". DeleteTeteFromList relies on
-            ' TypeTete being contained in this text.
+            ' A head of type T on axis Y is listed as "T (Y) ". DeleteTeteFromList looks for this
+            ' exact text.
             _listeNomTete.Add(te.TypeTete & " (" & axes.ToString & ") ")
         Next
     End Sub
@@ -443,7 +443,8 @@ Public Class UserControlTestPositionsContainer
     Private Sub Deplacement(ByVal point As Position)
 
         ' The wait cursor and status stay until DeplacementService.Deplacement returns. The
-        ' Finally restores them even when the move throws.
+        ' Finally restores them even when the move throws; surveillance stays stopped while a
+        ' test runs, as SetupAction left it.
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
         Form01_appli.SurveillanceStop()
@@ -456,7 +457,7 @@ Public Class UserControlTestPositionsContainer
             L_StatusValue.Text = String.Empty
             L_StatusValue.BackColor = Control.DefaultBackColor
             L_StatusValue.Refresh()
-            Form01_appli.SurveillanceStart()
+            If Not _testStarted Then Form01_appli.SurveillanceStart()
             Me.Cursor = System.Windows.Forms.Cursors.Default
         End Try
 

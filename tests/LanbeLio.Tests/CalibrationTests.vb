@@ -43,6 +43,14 @@ Public Class CalibrationTests
             Assert.Equal(tilt + 37, CInt(row.PosActuelTilt.Text))
             Assert.Equal(rot + 37, CInt(row.PosActuelRotation.Text))
 
+            ' A step too large for a motor target is refused with a message, and the row stays usable.
+            Using closer As New DialogCloser()
+                screen.Consigne.Text = If(head.XFromMotor < 0, Integer.MinValue, Integer.MaxValue).ToString()
+                row.PosActuelTranslation.PerformClick()
+                Assert.Equal(1, closer.Shown)
+            End Using
+            Assert.True(row.PosActuelTilt.Enabled)
+
             Using closer As New DialogCloser()
                 screen.Quitter.PerformClick()
                 Assert.Equal(1, closer.Shown)
@@ -103,6 +111,19 @@ Public Class CalibrationTests
             File.WriteAllText("Config/Phantom.xml", saved)
             DeleteBackups("Phantom.xml.*.bak")
             config.ChargementConfigurationFantome()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SmartCalibrationLeavesOutEveryHeadThatCannotBeCalibratedAutomatically()
+        Dim heads = HitSystem.Instance.TetesMap.Values.Where(Function(h) h.IsCalibrableAuto).ToList()
+        Dim manual = heads.Take(2).ToList()
+        Try
+            manual.ForEach(Sub(h) Call CObj(h).Configure(63, "false"))
+            Call New UserControlCalibrationAutomatiqueContainer(heads).Dispose()
+            Assert.Empty(heads.Intersect(manual))
+        Finally
+            manual.ForEach(Sub(h) Call CObj(h).Configure(63, "true"))
         End Try
     End Sub
 

@@ -60,16 +60,52 @@ Public Class MovingHeadsTests
             AssertNear(0, AxeEnum.X)
             AssertNear(0, AxeEnum.Z)
 
+            ' Quit is clicked again while the heads go home: the second click does nothing.
+            uc.ConsigneX.Text = "100"
+            uc.B_DemarrerManuel.PerformClick()
+            Dim again As New Timer With {.Interval = 10}
+            AddHandler again.Tick, Sub()
+                                       again.Stop()
+                                       uc.Quitter.PerformClick()
+                                   End Sub
             Dim started = Date.Now.AddSeconds(-1)
-            uc.Quitter.PerformClick()
-            While uc.BackgroundWorker1.IsBusy
-                Application.DoEvents()
-                Threading.Thread.Sleep(50)
-            End While
+            Using closer As New DialogCloser()
+                again.Start()
+                uc.Quitter.PerformClick()
+                While uc.BackgroundWorker1.IsBusy
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(50)
+                End While
+                Assert.Equal(0, closer.Shown)
+            End Using
+            again.Dispose()
             Assert.Empty(main.PanelBase.Controls.OfType(Of UserControlAutoDeplacementPosition)())
             Assert.True(IO.File.GetLastWriteTime(DayFile(".pdf")) >= started)
             Assert.Equal(Format(0, 0, 0), LogTargets().Last())
         Finally
+            SignOut(main)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ManualScreenDrawsTheArrowOfEachNegatedAxisReversed()
+        Dim main = StartedProgram.SignIn("maintuser", "SUPERPASS_PLACEHOLDER")
+        HitSystem.Instance.CoordinateSystem = "yXz"
+        Try
+            main.ManuToolStripMenuItem.PerformClick()
+            Dim uc = main.PanelBase.Controls.OfType(Of UserControlAutoDeplacementPosition)().Single()
+            Dim size = uc.PictureBox1.ClientSize
+            Using picture As New Bitmap(size.Width, size.Height), g = Graphics.FromImage(picture)
+                g.Clear(Color.White)
+                GetType(UserControlAutoDeplacementPosition).GetMethod("PictureBox1_Paint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(uc, {uc.PictureBox1, New PaintEventArgs(g, New Rectangle(Point.Empty, size))})
+                ' In yXz, Y takes the first arrow reversed (to the lower left), X the second as it is (to the upper left).
+                Dim ox = size.Width \ 2, oy = size.Height * 4 \ 10
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(ox - 30, oy + 12).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(ox - 28, oy - 16).ToArgb())
+            End Using
+        Finally
+            HitSystem.Instance.CoordinateSystem = "XYZ"
             SignOut(main)
         End Try
     End Sub
