@@ -250,9 +250,9 @@ namespace WelviMex
             var fullPath = Path.Combine(ServiceFactory.Instance.GetConfigurationService().ConfigFilePath, string.Format(ETAL_FILE_TEMPLATE_LEGACY, _head.TypeTete));
             if (File.Exists(fullPath))
             {
-                // An empty file throws from First() here, outside the try, and so does any read
-                // error.
-                var firstLine = File.ReadLines(fullPath).First();
+                // An empty file is taken as a corrupted one; a read error throws here, outside the
+                // try.
+                var firstLine = File.ReadLines(fullPath).FirstOrDefault() ?? string.Empty;
                 var parts = firstLine.Split(';');
                 if ((parts[0] != "Coeffs") || (parts.Length != Poly.Length + 1))
                 {
@@ -289,7 +289,7 @@ namespace WelviMex
             var fullPath = Path.Combine(ServiceFactory.Instance.GetConfigurationService().ConfigFilePath, string.Format(ETAL_FILE_TEMPLATE, _head.RailAdr));
             if (File.Exists(fullPath))
             {
-                var firstLine = File.ReadLines(fullPath).First();
+                var firstLine = File.ReadLines(fullPath).FirstOrDefault() ?? string.Empty;
                 var parts = firstLine.Split(';');
                 if ((parts[0] != "Coeffs") || (parts.Length != Poly.Length + 1))
                 {

@@ -1,3 +1,4 @@
+using System.Reflection;
 using WelviMex.Hardware;
 
 namespace WelviMex.Tests;
@@ -63,5 +64,17 @@ public class HeadsTests
         Assert.NotSame(stepper, head.Translation);
         var calibration = head.GetCalibrationCourante().X;
         Assert.InRange(head.XFromEncoderRounded, calibration - 7, calibration + 7);
+    }
+
+    [Fact]
+    public void AMoveToWhereTheRailStandsEndsAfterAClosedLoopTimeout()
+    {
+        var head = HitSystem.Instance.TetesMap[3];
+        // The state that a rail stuck for 45 s leaves behind.
+        var state = head.GetType().GetField("State", BindingFlags.Instance | BindingFlags.NonPublic)!;
+        state.SetValue(head, Enum.Parse(state.FieldType, "Faulty"));
+        var passes = 0;
+        head.XMoveToSafe(head.XFromEncoderRounded, () => ++passes > 30 ? throw new TimeoutException() : false);
+        Assert.Equal(1, passes);
     }
 }

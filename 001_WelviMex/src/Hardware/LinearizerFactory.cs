@@ -22,9 +22,12 @@ namespace WelviMex.Hardware
                         throw new Exception("Linearization device not found");
                     }
                 }
-                // The result of Init is not checked, so the cached linearizer may have a null
-                // hitAxis.
-                _lin.Init();
+                // A failed Init is not cached, so the next call tries again.
+                if (!_lin.Init())
+                {
+                    _lin = null;
+                    throw new Exception(Messages.Err_notinit);
+                }
             }
             // Every call recentres the rig, including the ones that return the cached instance.
             _lin.gotoMiddle();

@@ -632,7 +632,8 @@ internal abstract class Head : ILaserHead
 
     /// <summary>
     /// Setting a target only arms the state machine: if the rounded encoder position already equals
-    /// the target, State is left unchanged and no move starts.
+    /// the target, no move starts and State is left unchanged, but for a Faulty axis, which ends as
+    /// a finished move would.
     /// </summary>
     public void SetTranslationAxisTarget(int xs)
     {
@@ -640,6 +641,8 @@ internal abstract class Head : ILaserHead
         deplErreur = xTarget - XFromEncoderRounded;
         if (!arrived())
             State = RunState.Ready;
+        else if (State == RunState.Faulty)
+            State = getFinalState();
     }
 
     protected virtual void firstmotorcommand()
@@ -728,7 +731,8 @@ internal abstract class Head : ILaserHead
         }
 
         // Faulty, Ready and Waiting all return false. After a timeout the state stays Faulty, so
-        // later calls do nothing and keep returning false until a new target sets Ready again.
+        // later calls do nothing and keep returning false until a new target sets Ready again, or
+        // one already reached ends it.
         return State == RunState.Checking || State == RunState.Idle;
     }
 

@@ -134,7 +134,8 @@ internal class AutoTestService : IAutoTestService
         }
         catch (Exception)
         {
-            // ignored
+            // The row is still ended, so the next step starts a line of its own.
+            tw.WriteLine(string.Empty);
         }
     }
 

@@ -612,8 +612,8 @@ namespace WelviMex.Services.Impl
                     {
                         numPointsRegression++;
                         sumPosRegression = sumPosRegression + Position[range];
-                        sumPosSquareRegression = sumPosSquareRegression + Position[range] * Position[range];
-                        sumPosPositionRegression = sumPosPositionRegression + Position[range] * Value[range];
+                        sumPosSquareRegression = sumPosSquareRegression + (double)Position[range] * Position[range];
+                        sumPosPositionRegression = sumPosPositionRegression + (double)Position[range] * Value[range];
                         sumPositionRegression = sumPositionRegression + Value[range];
                     }
                 }
@@ -636,8 +636,8 @@ namespace WelviMex.Services.Impl
                         {
                             numPointsRegression++;
                             sumPosRegression = sumPosRegression + Position[range];
-                            sumPosSquareRegression = sumPosSquareRegression + Position[range] * Position[range];
-                            sumPosPositionRegression = sumPosPositionRegression + Position[range] * Value[range];
+                            sumPosSquareRegression = sumPosSquareRegression + (double)Position[range] * Position[range];
+                            sumPosPositionRegression = sumPosPositionRegression + (double)Position[range] * Value[range];
                             sumPositionRegression = sumPositionRegression + Value[range];
                             break;
                         }
@@ -647,8 +647,8 @@ namespace WelviMex.Services.Impl
                     {
                         numPointsRegression++;
                         sumPosRegression = sumPosRegression + Position[range];
-                        sumPosSquareRegression = sumPosSquareRegression + Position[range] * Position[range];
-                        sumPosPositionRegression = sumPosPositionRegression + Position[range] * Value[range];
+                        sumPosSquareRegression = sumPosSquareRegression + (double)Position[range] * Position[range];
+                        sumPosPositionRegression = sumPosPositionRegression + (double)Position[range] * Value[range];
                         sumPositionRegression = sumPositionRegression + Value[range];
                         if (Value[range] == Value[rangeLimit - 1])
                         {

@@ -43,7 +43,7 @@ private const string EXTENSION = "pdf";
         /// Writes a calibration QC PDF comparing each laser head's previous red and green
         /// calibration with its current one, and returns the full file path. Unlike the movement
         /// report there is no try/finally, so an exception after the stream opens leaves the file
-        /// partly written and the document unclosed.
+        /// partly written, though closed.
         /// </summary>
         public string GenererRapportCalibration(IHitSystem hitSystem, IDictionary<ILaserHead, IList<Calibration>> previousCalibrations, bool fSmart)
         {
@@ -67,7 +67,9 @@ private const string EXTENSION = "pdf";
             Font fontaxeRed = FontFactory.GetFont("Arial", 10, Font.BOLD, BaseColor.Red);
 
             Document doc = new Document();
-            PdfWriter.GetInstance(doc, new FileStream(result, FileMode.Create));
+            // The stream is closed when the method leaves, even by an exception.
+            using var pdfStream = new FileStream(result, FileMode.Create);
+            PdfWriter.GetInstance(doc, pdfStream);
             doc.Open();
             doc.AddAuthor("Example Medical");
             doc.AddCreationDate();
@@ -96,7 +98,7 @@ private const string EXTENSION = "pdf";
             pCenter.Add(Chunk.Newline);
             pCenter.Add(new Phrase(string.Format(Messages.CQ_Norme, hitSystem.CoordinateSystem), fontParagraph));
             pCenter.Add(Chunk.Newline);
-            pCenter.Add(new Phrase(string.Format(Messages.CQ_Date, System.DateTime.Now.ToString("G", System.Globalization.CultureInfo.CurrentCulture), fontParagraph)));
+            pCenter.Add(new Phrase(string.Format(Messages.CQ_Date, System.DateTime.Now.ToString("G", System.Globalization.CultureInfo.CurrentCulture)), fontParagraph));
             pCenter.Add(Chunk.Newline);
             pCenter.Alignment = Element.ALIGN_RIGHT;
 
@@ -366,7 +368,7 @@ private const string EXTENSION = "pdf";
                 pCenter.Add(Chunk.Newline);
                 pCenter.Add(new Phrase(string.Format(Messages.CQ_Norme, hitSystem.CoordinateSystem), fontParagraph));
                 pCenter.Add(Chunk.Newline);
-                pCenter.Add(new Phrase(string.Format(Messages.CQ_Date, System.DateTime.Now.ToString("G", System.Globalization.CultureInfo.CurrentCulture), fontParagraph)));
+                pCenter.Add(new Phrase(string.Format(Messages.CQ_Date, System.DateTime.Now.ToString("G", System.Globalization.CultureInfo.CurrentCulture)), fontParagraph));
                 pCenter.Add(Chunk.Newline);
                 pCenter.Alignment = Element.ALIGN_RIGHT;
 

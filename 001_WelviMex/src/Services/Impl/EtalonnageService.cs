@@ -265,11 +265,13 @@ namespace WelviMex.Services.Impl
 
                     // Only the first and last points get a second alignment attempt, shifted
                     // inward by TETE_MARGIN*MANUAL_MARGIN, which is 6. On the middle points an
-                    // alignment failure is ignored.
+                    // alignment failure is ignored. The shifted point is then the set point.
+                    Double consigne = positionTete;
                     if (!linearizationDevice.alignOnCell() && (i == 0 || i == nbPointsSouhaites - 1))
                     {
                         // Retente avec une décalage - margin * 2
-                        laserHead.XMoveMetricOpenLoopNoWait(positionTete + (i == 0 ? TETE_MARGIN : -TETE_MARGIN) * MANUAL_MARGIN, attenteDisponibiliteCallback);
+                        consigne = positionTete + (i == 0 ? TETE_MARGIN : -TETE_MARGIN) * MANUAL_MARGIN;
+                        laserHead.XMoveMetricOpenLoopNoWait(isValidation ? laserHead.AxisLinearization.InverseLinearization(consigne) : consigne, attenteDisponibiliteCallback);
                         laserHead.Translation.WaitDone(attenteDisponibiliteCallback);
 
                         if (!linearizationDevice.alignOnCell())
@@ -280,7 +282,7 @@ namespace WelviMex.Services.Impl
 
                     if (isValidation)
                     {
-                        resultats[nbPointsUtilises, 3] = positionTete;
+                        resultats[nbPointsUtilises, 3] = consigne;
                     }
                     else
                     {

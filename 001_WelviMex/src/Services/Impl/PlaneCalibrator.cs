@@ -447,7 +447,7 @@ public class PlaneCalibrator : IPlaneCalibrator
                 double dzsens = smartSens.metric(i);
                 // The key is chan[i] - 1 here but chan[i] in the fast branch below.
                 residues.Add(chan[i] - 1,
-                    dzsens - dx/head.XScale + dzsens);
+                    dzsens - dx/head.XScale);
 
             }
 

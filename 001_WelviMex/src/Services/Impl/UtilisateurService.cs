@@ -3,6 +3,7 @@ using WelviMex.Properties;
 using log4net;
 using System;
 using System.Collections.Generic;
+using System.Configuration;
 using System.IO;
 using System.Linq;
 using System.Security.Cryptography;
@@ -15,7 +16,8 @@ namespace WelviMex.Services.Impl
         #region  Init
 
         private const string SUPERUSER = "maintuser";
-        private const string SUPERPASS = "SUPERPASS_PLACEHOLDER";
+        // The maintenance password is the setting maintenancePassword; without it, the built-in one.
+        private static readonly string SUPERPASS = ConfigurationManager.AppSettings["maintenancePassword"] ?? "SUPERPASS_PLACEHOLDER";
         private const string passWord = "CRED_KEY_PLACEHOLDER";
         private const string credFile = "Config/Lasers.cred";
         private const string credBackup = "Config/Backup/Lasers.cred";
@@ -147,6 +149,9 @@ namespace WelviMex.Services.Impl
             {
                 if (password.Contains(';') || username.Contains(';'))
                     throw new Exception(Messages.Erreur_NoSemicolon);
+                SystemUser other = UserGet(username);
+                if (other != null && other != su)
+                    throw new Exception(Messages.Erreur_UtilisateurExistant);
 
                 SystemUser backup = new SystemUser(su);
 
@@ -235,6 +240,8 @@ namespace WelviMex.Services.Impl
                             cryptoStream.Write(buff, 0, buff.Length);
                             cryptoStream.FlushFinalBlock();
                             
+                            // Once the file decrypts, its users replace any that a failed read of the other file left.
+                            systemUsers.Clear();
                             memoryStream.Position = 0;
                             string s;
                             while ((s = reader.ReadLine()) != null)
