@@ -149,7 +149,7 @@ namespace WelviMex.Services.Impl
             {
                 if (password.Contains(';') || username.Contains(';'))
                     throw new Exception(Messages.Erreur_NoSemicolon);
-                SystemUser other = UserGet(username);
+                SystemUser other = UserGet(username.Trim());
                 if (other != null && other != su)
                     throw new Exception(Messages.Erreur_UtilisateurExistant);
 
