@@ -693,8 +693,8 @@ Public Class Form01_appli
             Me.MaterielToolStripMenuItem.Visible = False
         End If
 
-        ' Max throws on an empty sequence, so this assumes TetesMap holds at least one head.
-        Dim maxl = Me.listeTete.Max(Function(p) TextRenderer.MeasureText(p.TypeTete, menuFont).Width)
+        ' With no head configured the widest head label counts as 0, so the System label sets the width.
+        Dim maxl = Me.listeTete.Select(Function(p) TextRenderer.MeasureText(p.TypeTete, menuFont).Width).DefaultIfEmpty().Max()
 
         ' Every side item gets the width of the widest label among the head names and the System
         ' label, so the column lines up.
@@ -879,7 +879,7 @@ Public Class Form01_appli
 
             If labelVersion IsNot Nothing Then
                 labelVersion.Location = New Point(left + (panelImageAccueil.Width \ 2) - TextRenderer.MeasureText(labelVersion.Text, labelVersion.Font).Width \ 2,
-                                                 top + panelImageAccueil.Height + 10)
+                                                 top + panelImageAccueil.Height + ScaleValue(10))
             End If
         End If
     End Sub
@@ -890,9 +890,10 @@ Public Class Form01_appli
 
     Private Sub CloseUc()
         ActiverMenu(True, True, True)
-        ' The reference is cleared after removal, so later resizes no longer touch the closed
-        ' control.
+        ' The closed control is disposed and its reference cleared, so later resizes no longer
+        ' touch it.
         PanelBase.Controls.Remove(userControlContainer)
+        userControlContainer?.Dispose()
         UserContainer = Nothing
         InitialiseAccueilImage()
     End Sub

@@ -416,8 +416,9 @@ Public Class IHM_AjouterEtalonnage
         TB_MaxError.Text = yMax.ToString("N2")
 
         Dim graphePane As GraphPane = graph.GraphPane
-        graphePane.Y2Axis.Scale.Min = yMin * 1.1
-        graphePane.Y2Axis.Scale.Max = yMax * 1.1
+        ' The curve is on YAxis; only widening keeps the uncorrected curve drawn before it whole.
+        graphePane.YAxis.Scale.Min = Math.Min(graphePane.YAxis.Scale.Min, yMin * 1.1)
+        graphePane.YAxis.Scale.Max = Math.Max(graphePane.YAxis.Scale.Max, yMax * 1.1)
 
         graph.AxisChange()
 

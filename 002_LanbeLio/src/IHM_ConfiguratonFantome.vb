@@ -117,8 +117,11 @@ Public Class IHM_ConfiguratonFantome
                 conf.Channel2 = DGV_Tetes.Rows(index).Cells(3).Value
                 conf.CellsDist = DGV_Tetes.Rows(index).Cells(4).Value
                 conf.CellDeport = DGV_Tetes.Rows(index).Cells(5).Value
-                conf.LaserYaw = DGV_Tetes.Rows(index).Cells(7).Value
-                conf.Focus = DGV_Tetes.Rows(index).Cells(8).Value
+                ' A head's other rows leave yaw and focus empty and read-only, so their stored values stay.
+                If Not DGV_Tetes.Rows(index).Cells(7).ReadOnly Then
+                    conf.LaserYaw = DGV_Tetes.Rows(index).Cells(7).Value
+                    conf.Focus = DGV_Tetes.Rows(index).Cells(8).Value
+                End If
                 index += 1
             Next
         Next

@@ -381,9 +381,9 @@ Public Class IHM_EtalonnageManuel
     Private Sub SetupAction()
 
         If isStarted Then
-            ' Invariant culture: "12.5" parses, but "12,5" or an empty box throws. The caller
-            ' catches the error and the step does not happen.
-            etalonnageService.PositionMesure = Double.Parse(Me.TB_positionMesure.Text, Globalization.CultureInfo.InvariantCulture)
+            ' A decimal comma is read as a point, so "12,5" and "12.5" both give 12.5; an empty box
+            ' throws. The caller catches the error and the step does not happen.
+            etalonnageService.PositionMesure = Double.Parse(Me.TB_positionMesure.Text.Replace(",", "."), Globalization.CultureInfo.InvariantCulture)
             TB_positionMesure.ReadOnly = True
         End If
 

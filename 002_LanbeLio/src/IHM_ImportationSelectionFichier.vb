@@ -44,7 +44,7 @@ Public Class IHM_ImportationSelectionFichier
     End Sub
 
     Private Sub LV_TpsFiles_ItemSelectionChanged(sender As Object, e As ListViewItemSelectionChangedEventArgs) Handles LV_TpsFiles.ItemSelectionChanged
-        Me.selectedFilename = e.Item.Text
+        Me.selectedFilename = If(e.IsSelected, e.Item.Text, String.Empty)
         Me.TB_Fichier.Text = Me.selectedFilename
     End Sub
 

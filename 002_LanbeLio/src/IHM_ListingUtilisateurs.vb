@@ -75,13 +75,15 @@ Public Class IHM_ListingUtilisateurs
     End Sub
 
     Private Sub Btn_modify_Click(sender As Object, e As EventArgs) Handles Btn_modify.Click
-        ' Relies on one selected row; MultiSelect is off and FullRowSelect is on, so
+        ' Does nothing without a selected row; MultiSelect is off and FullRowSelect is on, so
         ' SelectedRows(0) is the whole selected row.
+        If DGV_Utilisateurs.SelectedRows.Count = 0 Then Return
         IHM_ModifierUtilisateur.SystemUserCourant = ServiceFactory.Instance.CreateUtilisateurService.UserGet(CStr(DGV_Utilisateurs.SelectedRows(0).Cells(0).Value))
         IHM_ModifierUtilisateur.ShowDialog()
     End Sub
 
     Private Sub Btn_remove_Click(sender As Object, e As EventArgs) Handles Btn_remove.Click
+        If DGV_Utilisateurs.SelectedRows.Count = 0 Then Return
         Dim UserName = CStr(DGV_Utilisateurs.SelectedRows(0).Cells(0).Value)
         Dim customBoxResult = MessageBox.Show(UserName & " : " & My.Resources.Messages.Alert_Voulezvousvraimentsupprimerlutilisateur,
                                               "Confirmation",

@@ -166,7 +166,7 @@ Public Class UserControlTimer
     End Sub
 
     Private Sub B_25_Click(sender As Object, e As EventArgs) Handles B_25.Click
-        RaiseEvent SetTimerValue(1)
+        RaiseEvent SetTimerValue(25)
 
 
         B_30.FlatStyle = FlatStyle.Standard

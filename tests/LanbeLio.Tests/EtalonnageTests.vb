@@ -38,7 +38,8 @@ Public Class EtalonnageTests
                     Assert.Equal(i.ToString(), screen.TB_positionIndex.Text)
                     Dim consigne = Double.Parse(screen.TB_positionAxe.Text, CultureInfo.InvariantCulture)
                     Assert.InRange(head.readXMetric(), consigne - 0.05, consigne + 0.05)
-                    screen.TB_positionMesure.Text = (1.01 * consigne + 0.5).ToString(CultureInfo.InvariantCulture)
+                    ' Odd points are typed with a decimal comma, as in a French locale.
+                    screen.TB_positionMesure.Text = (1.01 * consigne + 0.5).ToString(CultureInfo.GetCultureInfo(If(i Mod 2 = 0, "", "fr-FR")))
                     If i < 4 Then screen.Btn_next.PerformClick()
                 Next
                 Assert.False(screen.Btn_next.Enabled)

@@ -31,4 +31,25 @@ Public Class LoginTests
         Assert.True(LanbeLio.My.MyProject.Forms.LoginForm1.Visible)
         LanbeLio.My.MyProject.Forms.LoginForm1.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub MainWindowOpensWithNoHeadConfigured()
+        Dim heads = HitSystem.Instance.TetesMap.ToList()
+        Dim main As New Form01_appli()
+        HitSystem.Instance.TetesMap.Clear()
+        Try
+            Using closer As New DialogCloser()
+                main.Show()
+                Application.DoEvents()
+                Assert.Equal(0, closer.Shown)
+            End Using
+            Assert.Equal(1, main.MenuEtatTete.Items.Count)
+        Finally
+            For Each head In heads
+                HitSystem.Instance.TetesMap.Add(head)
+            Next
+            main.CloseSessionToolStripMenuItem.PerformClick()
+            LanbeLio.My.MyProject.Forms.LoginForm1.Dispose()
+        End Try
+    End Sub
 End Class

@@ -89,7 +89,7 @@ Public Class MovingHeadsTests
                         HitSystem.Instance.TetesY.Select(Function(h) h.TypeTete & " (Y) "))
             Assert.Equal(heads.OrderBy(Function(s) s), uc.TB_teteactives.Lines.Where(Function(l) l <> "").OrderBy(Function(s) s))
 
-            uc.UcTimer.B_25.PerformClick()
+            uc.UcTimer.Bt_2.PerformClick()
             Dim before = LogTargets().Count
             ' Stop is clicked while the heads move from the 10 mm step to the next one.
             AddHandler stopper.Tick, Sub()
@@ -117,6 +117,18 @@ Public Class MovingHeadsTests
             stopper.Dispose()
             SignOut(main)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub TimerButtonsReportTheirSeconds()
+        Using timer As New UserControlTimer()
+            Dim reported As New List(Of Integer)
+            AddHandler timer.SetTimerValue, AddressOf reported.Add
+            For Each button In {timer.Bt_2, timer.Bt_5, timer.Bt_10, timer.Bt_15, timer.Bt_20, timer.B_25, timer.B_30}
+                button.PerformClick()
+            Next
+            Assert.Equal({2, 5, 10, 15, 20, 25, 30}, reported)
+        End Using
     End Sub
 
     <Fact>

@@ -44,6 +44,11 @@ Public Class UsersTests
             Sub()
                 Dim list = LanbeLio.My.MyProject.Forms.IHM_ListingUtilisateurs
                 list.Show()
+                ' With no row selected, as when the list is empty, Modifier and Supprimer do nothing.
+                list.DGV_Utilisateurs.ClearSelection()
+                For Each button In {list.Btn_modify, list.Btn_remove}
+                    Assert.Empty(BoxesShownBy(AddressOf button.PerformClick))
+                Next
                 For Each u In {({"t5qa", "Martin", "Alice", SystemUser.QA}), ({"t5clin", "Durand", "Bob", SystemUser.CLINICAL})}
                     Dim add As New IHM_AjouterUtilisateur()
                     add.Show()
