@@ -85,6 +85,7 @@ namespace WelviMex.Hardware
         void SwitchAllLaserToInitialColor();
         void AddTpsSource(ITpsSource source);
         void AddHeadStatusChangeHandler(StatutTeteChangeEventHandler displayHandler);
+        void RemoveHeadStatusChangeHandler(StatutTeteChangeEventHandler displayHandler);
         void Start(ProgressDelegate progressDelegate, bool skipHoming = true, bool dothrow = false);
         void Reconnect(ProgressDelegate progressDelegate, bool skipHoming = true, bool dothrow = false);
         void Stop();

@@ -349,8 +349,10 @@ Public Class Form01_appli
 
     Private Sub CloseSessionToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CloseSessionToolStripMenuItem.Click
         ' With this False, FormClosing returns at once, so there is no confirmation and no
-        ' HitSystem.Shutdown. The login form is shown before this form closes.
+        ' HitSystem.Shutdown. The login form is shown before this form closes, and the next login's
+        ' window registers its own status handler.
         ShutdownOnClose = False
+        HitSystem.Instance.RemoveHeadStatusChangeHandler(AddressOf SystemeStatutTeteChangeEventHandler)
         LoginForm1.Show()
 
         Me.Close()

@@ -26,7 +26,12 @@ Public Class LoginTests
             Assert.Contains(head.TypeTete, items)
         Next
 
+        ' Closing the session takes the window's head status handler off the system.
+        Dim statusEvent = GetType(HitSystem).Assembly.GetType("WelviMex.Hardware.Impl.Head").GetField("HeadStatusChangeSystemEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim handlers = Function() If(CType(statusEvent.GetValue(Nothing), [Delegate])?.GetInvocationList().Length, 0)
+        Dim signedIn = handlers()
         main.CloseSessionToolStripMenuItem.PerformClick()
+        Assert.Equal(signedIn - 1, handlers())
         Assert.True(main.IsDisposed)
         Assert.True(LanbeLio.My.MyProject.Forms.LoginForm1.Visible)
         LanbeLio.My.MyProject.Forms.LoginForm1.Dispose()

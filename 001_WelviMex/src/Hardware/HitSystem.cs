@@ -292,6 +292,11 @@ namespace WelviMex.Hardware
             Head.HeadStatusChangeSystemEvent += displayHandler;
         }
 
+        public void RemoveHeadStatusChangeHandler(StatutTeteChangeEventHandler displayHandler)
+        {
+            Head.HeadStatusChangeSystemEvent -= displayHandler;
+        }
+
         public void ChargementEtalonnage()
         {
             foreach (var tet in Instance.TetesMap.Values)
