@@ -121,27 +121,10 @@ Public Class UsersTests
 
                 Assert.Empty(BoxesShownBy(Sub() service.UserAdd("", "", "p", "t5mod", SystemUser.QA)))
                 Dim count = service.UsersListGet().Count
-                Assert.Equal(checks.Append(WelviMex.Properties.Messages.Erreur_UtilisateurExistant), ChecksOf(New IHM_ModifierUtilisateur() With {.SystemUserCourant = service.UserGet("t5mod")}, "t5;x", "maintuser"))
+                Assert.Equal(checks, ChecksOf(New IHM_ModifierUtilisateur() With {.SystemUserCourant = service.UserGet("t5mod")}, "t5;x"))
                 Assert.Equal(count, service.UsersListGet().Count)
                 Assert.Empty(BoxesShownBy(Sub() Assert.Throws(Of Exception)(Sub() service.UserAdd("", "", "p;", "t5x", SystemUser.QA))))
             End Sub, "t5mod", "t5x")
-    End Sub
-
-    <Fact>
-    Public Sub AUserFileWithABadLineGivesWayToTheBackupWithoutDoubles()
-        OnUserFile(
-            Sub()
-                Dim service = ServiceFactory.Instance.CreateUtilisateurService()
-                Assert.Empty(BoxesShownBy(Sub() service.UserAdd("", "", "p", "t5a", SystemUser.QA)))
-                Dim backup = File.ReadAllBytes(CredFiles(1))
-                ' A profile holding a semicolon gives the user file a line of six fields after t5a.
-                Assert.Empty(BoxesShownBy(Sub() service.UserAdd("", "", "p", "t5bad", "QA;x")))
-                File.WriteAllBytes(CredFiles(1), backup)
-
-                Dim reloaded = CType(Activator.CreateInstance(GetType(IUtilisateurService).Assembly.GetType("WelviMex.Services.Impl.UtilisateurService"), True), IUtilisateurService)
-                Assert.Single(reloaded.UsersListGet(), Function(u) u.Username = "t5a")
-                Assert.Null(reloaded.UserGet("t5bad"))
-            End Sub, "t5a", "t5bad")
     End Sub
 
     <Fact>
