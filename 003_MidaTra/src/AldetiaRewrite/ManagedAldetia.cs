@@ -4,6 +4,7 @@ using System.Runtime.InteropServices;
 using System.Threading;
 using ATBLib;
 using MidaTra.Exceptions;
+using MidaTra.Interceptor;
 using MidaTra.Properties;
 
 namespace MidaTra.AldetiaRewrite
@@ -102,7 +103,7 @@ namespace MidaTra.AldetiaRewrite
         {
             switch (Err)
             {
-                case -2147211452:
+                case ZalvariaDeviceInterceptor.E_TIMEOUT:
                     return Messages.Timeout;
                 case (int)CYAct.ACT_ABORT:
                     return Messages.Operationcancelled;
@@ -517,7 +518,7 @@ namespace MidaTra.AldetiaRewrite
                 if (timeout != 0)
                 {
                     if ((DateTime.Now - startTime).TotalMilliseconds > timeout)
-                        CreateError(-2147211452);
+                        CreateError(ZalvariaDeviceInterceptor.E_TIMEOUT);
                 }
 
                 // In small mode, a low word of all ones in the position is treated as a locked
@@ -590,7 +591,7 @@ namespace MidaTra.AldetiaRewrite
                 case (int)CYAct.ACT_ABORT:
                     message = Messages.Operationcancelled;
                     break;
-                case -2147211452:
+                case ZalvariaDeviceInterceptor.E_TIMEOUT:
                     message = Messages.Timeout;
                     break;
                 case (int)CYErr.E_SENSORLOST:
