@@ -135,9 +135,9 @@ namespace MidaTra.AldetiaRewrite
             {
                 // Cas d'activation des Triggers par SmartProxy
                 Triggers = ((int)(0xFF000000L           // CMD_TRIGGER
-                    + ((int)sen3 << 16)
-                    + ((int)sen2 << 8)
-                    + (int)sen1));
+                    + (sen3 << 16)
+                    + (sen2 << 8)
+                    + sen1));
             }
             else
             {
@@ -150,7 +150,7 @@ namespace MidaTra.AldetiaRewrite
             try
             {
                 int response = 0;
-                sensor.ExecuteLE((byte)1, Triggers, ref response);
+                sensor.ExecuteLE(1, Triggers, ref response);
             }
             catch (System.Exception e)
             {
@@ -183,7 +183,7 @@ namespace MidaTra.AldetiaRewrite
             try
             {
                 int response = 0;
-                sensor.ExecuteLE((byte)1, (int)trigger, ref response);
+                sensor.ExecuteLE(1, trigger, ref response);
             }
             catch (Exception)
             {
@@ -282,7 +282,7 @@ namespace MidaTra.AldetiaRewrite
                 {
                     // Si c'est une scan reduite, abandon
                     if (small)
-                        throw new DeviceException((IATBDevice)pDev, MidaTra.Properties.Messages.NoScanOnSmall);
+                        throw new DeviceException(pDev, MidaTra.Properties.Messages.NoScanOnSmall);
 
                     // Search: go to From at default speed, then sweep slowly toward To, stopping
                     // as soon as the laser is seen.
@@ -376,9 +376,9 @@ namespace MidaTra.AldetiaRewrite
                             gotoPos = xmax;
                         //! Si rien a faire on fait une faute. 
                         if (gotoPos == sp)
-                            throw new DeviceException((IATBDevice)pRail.Device(), string.Format(MidaTra.Properties.Messages.Exception_DeplacementMoteurHorsCourse, pRail.Device().Address(), (sp + nextStep)));
+                            throw new DeviceException(pRail.Device(), string.Format(MidaTra.Properties.Messages.Exception_DeplacementMoteurHorsCourse, pRail.Device().Address(), (sp + nextStep)));
 
-                        pRail.Goto(gotoPos, (short)0, (short)0, 0);
+                        pRail.Goto(gotoPos, 0, 0, 0);
                         WaitAxis(pRail, small, MOT_TO, 25);
                         // The position is re-read from the device, not taken as gotoPos, so the
                         // returned delta reflects the actual motion.
@@ -465,7 +465,7 @@ namespace MidaTra.AldetiaRewrite
                         target = highlimit;
                 }
 
-                trj.Goto(target, (short)0, (short)0, 0);
+                trj.Goto(target, 0, 0, 0);
                 // CELL_IN is used here as the wait argument.
                 trj.Wait(CELL_IN);
             }
@@ -490,7 +490,7 @@ namespace MidaTra.AldetiaRewrite
                 // Readdresses the caller's device object before moving; the change persists after
                 // the call.
                 dev.SetAddress(ad);
-                trj.Goto(s, (short)0, (short)0, 0);
+                trj.Goto(s, 0, 0, 0);
                 trj.Wait(CELL_IN);
             }
             catch (System.Runtime.InteropServices.COMException e)
