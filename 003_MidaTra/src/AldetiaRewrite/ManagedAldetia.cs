@@ -236,8 +236,7 @@ namespace MidaTra.AldetiaRewrite
         {
             // Integer division with a floor of 1, so it never returns zero. Example: filtered 730
             // with the large gain gives 730/50 = 14 steps; with the small gain, 730/10 = 73.
-            var value = Math.Max(1, Math.Abs(GetCellFiltered()) / (small ? CELLGAIN_HITM : CELLGAIN_HIT));
-            return value;
+            return Math.Max(1, Math.Abs(GetCellFiltered()) / (small ? CELLGAIN_HITM : CELLGAIN_HIT));
         }
 
         /// <summary>
@@ -334,8 +333,7 @@ namespace MidaTra.AldetiaRewrite
 
                         int val = GetCellFiltered();
 
-                        var ab_val = Math.Abs(val);
-                        if (ab_val < Config.TargetRadius)
+                        if (Math.Abs(val) < Config.TargetRadius)
                         {
                             break;                                  // We are focused !!!
                         }
