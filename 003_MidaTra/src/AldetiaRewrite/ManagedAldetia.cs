@@ -129,12 +129,12 @@ namespace MidaTra.AldetiaRewrite
         /// <param name="sen3"></param>
         public void TrigThreeSensors(int sen1, int sen2, int sen3)
         {
-            int Triggers;
+            int triggers;
 
             if (this.UseSmartProxy)
             {
                 // Cas d'activation des Triggers par SmartProxy
-                Triggers = ((int)(0xFF000000L           // CMD_TRIGGER
+                triggers = ((int)(0xFF000000L           // CMD_TRIGGER
                     + (sen3 << 16)
                     + (sen2 << 8)
                     + sen1));
@@ -142,7 +142,7 @@ namespace MidaTra.AldetiaRewrite
             else
             {
                 // Cas d'activation des Triggers par SmartController
-                Triggers = (1 << (sen1 - 1))
+                triggers = (1 << (sen1 - 1))
                     | (1 << (sen2 - 1))
                     | (1 << (sen3 - 1));
             }
@@ -150,7 +150,7 @@ namespace MidaTra.AldetiaRewrite
             try
             {
                 int response = 0;
-                sensor.ExecuteLE(1, Triggers, ref response);
+                sensor.ExecuteLE(1, triggers, ref response);
             }
             catch (System.Exception e)
             {
@@ -260,12 +260,12 @@ namespace MidaTra.AldetiaRewrite
             CYAlignConfig Config, bool pRevRail,
             ICYProgress pCallback)
         {
-            int sp = -99999; //! système de coordonnées 
+            int currentPos = -99999; //! système de coordonnées 
 
             int startPos = -99999;
 
             // Direction factor: pRevRail flips which way a positive cell reading drives the rail.
-            int c = (pRevRail) ? 1 : -1;
+            int direction = (pRevRail) ? 1 : -1;
 
             try
             {
@@ -297,8 +297,8 @@ namespace MidaTra.AldetiaRewrite
                     return 0;
 
                 pRail.Device().PingEx(0);
-                sp = pRail.Device().Status().Position;
-                startPos = sp;
+                currentPos = pRail.Device().Status().Position;
+                startPos = currentPos;
 
                 int old_sgn = Math.Sign(GetCellFiltered());
 
@@ -310,11 +310,11 @@ namespace MidaTra.AldetiaRewrite
                 // 400 or 1200 is used.
                 if (Math.Abs(GetCellFiltered()) < CELL_IN)
                 {
-                    nextStep = c * old_sgn * this.getStepsToCenter(small);
+                    nextStep = direction * old_sgn * this.getStepsToCenter(small);
                 }
                 else
                 {
-                    nextStep = c * old_sgn * (small ? INIMOVE_HITM : INIMOVE_HIT);
+                    nextStep = direction * old_sgn * (small ? INIMOVE_HITM : INIMOVE_HIT);
                 }
 
                 while (true)
@@ -360,27 +360,27 @@ namespace MidaTra.AldetiaRewrite
                         }
 
                         // Only the magnitude is kept; the direction always comes from the current
-                        // reading sign and c.
-                        nextStep = (c * Math.Sign(val) * Math.Abs(nextStep)); // || c in {-1, 1} || s in {-1, 1}
+                        // reading sign and direction.
+                        nextStep = (direction * Math.Sign(val) * Math.Abs(nextStep)); // || direction in {-1, 1} || s in {-1, 1}
 
                         old_sgn = Math.Sign(val);
 
                         //! Combien de pas faut il pour arriver sur le centre ? 
-                        int gotoPos = (sp + nextStep);
+                        int gotoPos = (currentPos + nextStep);
                         //! Securite : ajuster en fonction des butees. 
                         if (gotoPos < xmin)
                             gotoPos = xmin;
                         if (gotoPos > xmax)
                             gotoPos = xmax;
                         //! Si rien a faire on fait une faute. 
-                        if (gotoPos == sp)
-                            throw new DeviceException(pRail.Device(), string.Format(MidaTra.Properties.Messages.Exception_DeplacementMoteurHorsCourse, pRail.Device().Address(), (sp + nextStep)));
+                        if (gotoPos == currentPos)
+                            throw new DeviceException(pRail.Device(), string.Format(MidaTra.Properties.Messages.Exception_DeplacementMoteurHorsCourse, pRail.Device().Address(), (currentPos + nextStep)));
 
                         pRail.Goto(gotoPos, 0, 0, 0);
                         WaitAxis(pRail, small, MOT_TO, 25);
                         // The position is re-read from the device, not taken as gotoPos, so the
                         // returned delta reflects the actual motion.
-                        sp = pRail.Device().Status().Position;
+                        currentPos = pRail.Device().Status().Position;
                     }
 
                     ReadOneSensorFiltered(ncell, pCallback, Config);
@@ -392,9 +392,9 @@ namespace MidaTra.AldetiaRewrite
                 this.HandleCOMException(e, pRail, null);
             }
 
-            // If the target was reached without moving, startPos and sp both stay at -99999 and
+            // If the target was reached without moving, startPos and currentPos both stay at -99999 and
             // the result is 0.
-            return (startPos - sp);
+            return (startPos - currentPos);
         }
 
         /// <summary>
@@ -441,11 +441,11 @@ namespace MidaTra.AldetiaRewrite
         /// <summary>
         /// Turn the Device out of sequence.
         /// </summary>
-        /// <param name="ad">.</param>
+        /// <param name="address">.</param>
         /// <param name="signedsteps">.</param>
-        public void TurnDevice(byte ad, int signedsteps, int lowlimit = 0, int highlimit = 0)
+        public void TurnDevice(byte address, int signedsteps, int lowlimit = 0, int highlimit = 0)
         {
-            IATBDevice dev = MidatraModules.Instance.CreateDeviceForAldetia("SmartDRIVE", string.Empty, ad);
+            IATBDevice dev = MidatraModules.Instance.CreateDeviceForAldetia("SmartDRIVE", string.Empty, address);
 
             ISDRVTrajectory trj = dev as ISDRVTrajectory;
 
@@ -477,9 +477,9 @@ namespace MidaTra.AldetiaRewrite
         /// Goto the Device out of sequence.
         /// </summary>
         /// <param name="dev"></param>
-        /// <param name="ad">.</param>
-        /// <param name="s">.</param>
-        public void GotoDevice(IATBDevice dev, byte ad, int s)
+        /// <param name="address">.</param>
+        /// <param name="position">.</param>
+        public void GotoDevice(IATBDevice dev, byte address, int position)
         {
             ISDRVTrajectory trj = dev as ISDRVTrajectory;
 
@@ -487,8 +487,8 @@ namespace MidaTra.AldetiaRewrite
             {
                 // Readdresses the caller's device object before moving; the change persists after
                 // the call.
-                dev.SetAddress(ad);
-                trj.Goto(s, 0, 0, 0);
+                dev.SetAddress(address);
+                trj.Goto(position, 0, 0, 0);
                 trj.Wait(CELL_IN);
             }
             catch (System.Runtime.InteropServices.COMException e)
