@@ -66,7 +66,7 @@ namespace MidaTra.AldetiaRewrite
             this.mSum += newValue - oldValue;
             // Divides by the current count, so a partial window averages what it has: 2 then 4 in
             // a window of 10 gives 3.
-            this.mValue = this.mSum / (double)this.mBuffer.Count();
+            this.mValue = this.mSum / this.mBuffer.Count();
 
             return this.mValue;
         }

@@ -208,9 +208,9 @@ namespace MidaTra.Fake
             {
                 case RSTSTA:
                     {
-                        short rspTAG = (short)10;
-                        short rspDAT1 = (short)-100;
-                        short rspDAT2 = (short)-400;
+                        short rspTAG = 10;
+                        short rspDAT1 = -100;
+                        short rspDAT2 = -400;
                         (*status).RspTAG = rspTAG;
                         (*status).RspDAT = ((ushort)rspDAT1 << 16) | (ushort)rspDAT2;
                         return 0;
@@ -258,7 +258,7 @@ namespace MidaTra.Fake
         public int GetPar32(short index)
         {
             CheckAdress();
-            return (int)parameters[index];
+            return parameters[index];
         }
 
         public IATBDeviceInfo Identify()
