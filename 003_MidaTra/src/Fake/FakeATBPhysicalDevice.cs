@@ -488,12 +488,9 @@ namespace MidaTra.Fake
         public void SetOutputs(byte outSet, byte outClr)
         {
             CheckAdress();
-            int iOutSet = outSet;
-            int iClrOut = outClr;
             // Clear is applied before set, so a bit named in both ends up set. For example,
             // outputs 0110 with clear 0010 and set 0001 gives 0101.
-            int outWord = (int)(outputs & ~iClrOut | iOutSet);
-            outputs = (byte)outWord;
+            outputs = (byte)(outputs & ~outClr | outSet);
         }
         #endregion
 
