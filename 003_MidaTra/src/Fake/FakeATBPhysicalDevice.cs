@@ -113,7 +113,7 @@ namespace MidaTra.Fake
         unsafe private byte* responseDAT;// Device raw response - buffer
         private int[] parameters = new int[1000];
         private FakeMotor motor;
-        private int mode = 3;
+        private int mode = (int)SDRVMode.Advanced;
 
         private bool disposed = false;
         private Random rnd = new Random();
@@ -386,7 +386,7 @@ namespace MidaTra.Fake
             // This returns a copy with Mode forced to 3. The shared status block keeps Mode 0, so
             // StatusPtr readers see a different value.
             SDRVStatus status = (SDRVStatus)Marshal.PtrToStructure((IntPtr)this.status, typeof(SDRVStatus));
-            status.Mode = 3;
+            status.Mode = (short)SDRVMode.Advanced;
             return status;
         }
 
@@ -423,10 +423,10 @@ namespace MidaTra.Fake
         {
             CheckAdress();
 
-            // The limits are inclusive: parameters[26] is the minimum and parameters[28] the
+            // The limits are inclusive: INTER_POS_MIN is the minimum and INTER_POS_MAX the
             // maximum. Every parameter starts at 0, so only position 0 is accepted until both
             // limits are set.
-            if (pos > parameters[28] || pos < parameters[26])
+            if (pos > parameters[(int)SDRVPars.INTER_POS_MAX] || pos < parameters[(int)SDRVPars.INTER_POS_MIN])
                 throw new COMException("invalid position", unchecked((int)0x80042727));
 
             motor.Start(pos, vel, acc, timeout);
