@@ -13,12 +13,12 @@ namespace MidaTra.AldetiaRewrite
         /// <summary>
         /// Example: 0x12345678 gives LOWORD 0x5678 and HIWORD 0x1234.
         /// </summary>
-        public static ushort LOWORD(int a) => (ushort)(a & 0xffff);
+        public static ushort LOWORD(int value) => (ushort)(value & 0xffff);
 
         /// <summary>
         /// The mask clears the sign bits the arithmetic shift copies in, so -1 gives 0xFFFF.
         /// </summary>
-        public static ushort HIWORD(int a) => (ushort)((a >> 16) & 0xffff);
+        public static ushort HIWORD(int value) => (ushort)((value >> 16) & 0xffff);
 
         /// <summary>
         /// COM boolean: true is -1 (all bits set), not 1.

@@ -45,9 +45,9 @@ public class FakeATBPhysicalDevicePool
     /// reads back as 0.
     /// </summary>
     private static double[] _encoderRatio = new double[32];
-    public static void setEncoderRatio(byte address, double er)
+    public static void setEncoderRatio(byte address, double encoderRatio)
     {
-        _encoderRatio[address] = er;
+        _encoderRatio[address] = encoderRatio;
     }
 
     public static double GetEncoderRatio(byte address)

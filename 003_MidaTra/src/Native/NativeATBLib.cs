@@ -23,7 +23,7 @@ namespace MidaTra.Native
 
         public IATBManager LoadATB()
         {
-            IATBManager? handler = null;
+            IATBManager? manager = null;
 
 
             // Подключаем библиотеку
@@ -42,9 +42,9 @@ namespace MidaTra.Native
             {
                 throw new Exception($"Entry point not found in {lib}");
             }
-            OpenATBT? Open = Marshal.GetDelegateForFunctionPointer(func, typeof(OpenATBT)) as OpenATBT;
-            Open(ref handler);
-            return handler;
+            OpenATBT? open = Marshal.GetDelegateForFunctionPointer(func, typeof(OpenATBT)) as OpenATBT;
+            open(ref manager);
+            return manager;
         }
 
 
