@@ -274,14 +274,13 @@ public class ATBDeviceProxy : IZalvariaDevice, ISDRVDevice, IATBDevice, ISDRVTra
     }
 
     /// <summary>
-    /// The cast fails at run time if the wrapped device does not also implement
-    /// IZalvariaDeviceExtension; the same holds for the extension members below.
+    /// Forwarded to the wrapped device, as are the extension members below.
     /// </summary>
     public string LastCommand
     {
         get
         {
-            return ((IZalvariaDeviceExtension)zalvariaDevice).LastCommand;
+            return zalvariaDevice.LastCommand;
         }
     }
 
@@ -289,7 +288,7 @@ public class ATBDeviceProxy : IZalvariaDevice, ISDRVDevice, IATBDevice, ISDRVTra
     {
         get
         {
-            return ((IZalvariaDeviceExtension)zalvariaDevice).LastCommandArguments;
+            return zalvariaDevice.LastCommandArguments;
         }
     }
 
@@ -297,17 +296,17 @@ public class ATBDeviceProxy : IZalvariaDevice, ISDRVDevice, IATBDevice, ISDRVTra
     {
         get
         {
-            return ((IZalvariaDeviceExtension)zalvariaDevice).LastCommandInError;
+            return zalvariaDevice.LastCommandInError;
         }
     }
 
     public bool RawPing(int timeout = 0)
     {
-        return ((IZalvariaDeviceExtension)zalvariaDevice).RawPing(timeout);
+        return zalvariaDevice.RawPing(timeout);
     }
 
     public void FillMetrics(ZalvariaDeviceMetrics metrics)
     {
-        ((IZalvariaDeviceExtension)zalvariaDevice).FillMetrics(metrics);
+        zalvariaDevice.FillMetrics(metrics);
     }
 }
