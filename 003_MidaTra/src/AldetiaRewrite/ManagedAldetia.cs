@@ -4,6 +4,7 @@ using System.Runtime.InteropServices;
 using System.Threading;
 using ATBLib;
 using MidaTra.Exceptions;
+using MidaTra.Interceptor;
 using MidaTra.Properties;
 
 namespace MidaTra.AldetiaRewrite
@@ -102,7 +103,7 @@ namespace MidaTra.AldetiaRewrite
         {
             switch (Err)
             {
-                case -2147211452:
+                case ZalvariaDeviceInterceptor.E_TIMEOUT:
                     return Messages.Timeout;
                 case (int)CYAct.ACT_ABORT:
                     return Messages.Operationcancelled;
@@ -128,20 +129,20 @@ namespace MidaTra.AldetiaRewrite
         /// <param name="sen3"></param>
         public void TrigThreeSensors(int sen1, int sen2, int sen3)
         {
-            int Triggers;
+            int triggers;
 
             if (this.UseSmartProxy)
             {
                 // Cas d'activation des Triggers par SmartProxy
-                Triggers = ((int)(0xFF000000L           // CMD_TRIGGER
-                    + ((int)sen3 << 16)
-                    + ((int)sen2 << 8)
-                    + (int)sen1));
+                triggers = ((int)(0xFF000000L           // CMD_TRIGGER
+                    + (sen3 << 16)
+                    + (sen2 << 8)
+                    + sen1));
             }
             else
             {
                 // Cas d'activation des Triggers par SmartController
-                Triggers = (1 << (sen1 - 1))
+                triggers = (1 << (sen1 - 1))
                     | (1 << (sen2 - 1))
                     | (1 << (sen3 - 1));
             }
@@ -149,7 +150,7 @@ namespace MidaTra.AldetiaRewrite
             try
             {
                 int response = 0;
-                sensor.ExecuteLE((byte)1, Triggers, ref response);
+                sensor.ExecuteLE(1, triggers, ref response);
             }
             catch (System.Exception e)
             {
@@ -182,7 +183,7 @@ namespace MidaTra.AldetiaRewrite
             try
             {
                 int response = 0;
-                sensor.ExecuteLE((byte)1, (int)trigger, ref response);
+                sensor.ExecuteLE(1, trigger, ref response);
             }
             catch (Exception)
             {
@@ -235,8 +236,7 @@ namespace MidaTra.AldetiaRewrite
         {
             // Integer division with a floor of 1, so it never returns zero. Example: filtered 730
             // with the large gain gives 730/50 = 14 steps; with the small gain, 730/10 = 73.
-            var value = Math.Max(1, Math.Abs(GetCellFiltered()) / (small ? CELLGAIN_HITM : CELLGAIN_HIT));
-            return value;
+            return Math.Max(1, Math.Abs(GetCellFiltered()) / (small ? CELLGAIN_HITM : CELLGAIN_HIT));
         }
 
         /// <summary>
@@ -260,12 +260,12 @@ namespace MidaTra.AldetiaRewrite
             CYAlignConfig Config, bool pRevRail,
             ICYProgress pCallback)
         {
-            int sp = -99999; //! système de coordonnées 
+            int currentPos = -99999; //! système de coordonnées 
 
             int startPos = -99999;
 
             // Direction factor: pRevRail flips which way a positive cell reading drives the rail.
-            int c = (pRevRail) ? 1 : -1;
+            int direction = (pRevRail) ? 1 : -1;
 
             try
             {
@@ -281,7 +281,7 @@ namespace MidaTra.AldetiaRewrite
                 {
                     // Si c'est une scan reduite, abandon
                     if (small)
-                        throw new DeviceException((IATBDevice)pDev, MidaTra.Properties.Messages.NoScanOnSmall);
+                        throw new DeviceException(pDev, MidaTra.Properties.Messages.NoScanOnSmall);
 
                     // Search: go to From at default speed, then sweep slowly toward To, stopping
                     // as soon as the laser is seen.
@@ -297,8 +297,8 @@ namespace MidaTra.AldetiaRewrite
                     return 0;
 
                 pRail.Device().PingEx(0);
-                sp = pRail.Device().Status().Position;
-                startPos = sp;
+                currentPos = pRail.Device().Status().Position;
+                startPos = currentPos;
 
                 int old_sgn = Math.Sign(GetCellFiltered());
 
@@ -310,11 +310,11 @@ namespace MidaTra.AldetiaRewrite
                 // 400 or 1200 is used.
                 if (Math.Abs(GetCellFiltered()) < CELL_IN)
                 {
-                    nextStep = c * old_sgn * this.getStepsToCenter(small);
+                    nextStep = direction * old_sgn * this.getStepsToCenter(small);
                 }
                 else
                 {
-                    nextStep = c * old_sgn * (small ? INIMOVE_HITM : INIMOVE_HIT);
+                    nextStep = direction * old_sgn * (small ? INIMOVE_HITM : INIMOVE_HIT);
                 }
 
                 while (true)
@@ -333,8 +333,7 @@ namespace MidaTra.AldetiaRewrite
 
                         int val = GetCellFiltered();
 
-                        var ab_val = Math.Abs(val);
-                        if (ab_val < Config.TargetRadius)
+                        if (Math.Abs(val) < Config.TargetRadius)
                         {
                             break;                                  // We are focused !!!
                         }
@@ -361,27 +360,27 @@ namespace MidaTra.AldetiaRewrite
                         }
 
                         // Only the magnitude is kept; the direction always comes from the current
-                        // reading sign and c.
-                        nextStep = (c * Math.Sign(val) * Math.Abs(nextStep)); // || c in {-1, 1} || s in {-1, 1}
+                        // reading sign and direction.
+                        nextStep = (direction * Math.Sign(val) * Math.Abs(nextStep)); // || direction in {-1, 1} || s in {-1, 1}
 
                         old_sgn = Math.Sign(val);
 
                         //! Combien de pas faut il pour arriver sur le centre ? 
-                        int gotoPos = (sp + nextStep);
+                        int gotoPos = (currentPos + nextStep);
                         //! Securite : ajuster en fonction des butees. 
                         if (gotoPos < xmin)
                             gotoPos = xmin;
                         if (gotoPos > xmax)
                             gotoPos = xmax;
                         //! Si rien a faire on fait une faute. 
-                        if (gotoPos == sp)
-                            throw new DeviceException((IATBDevice)pRail.Device(), string.Format(MidaTra.Properties.Messages.Exception_DeplacementMoteurHorsCourse, pRail.Device().Address(), (sp + nextStep)));
+                        if (gotoPos == currentPos)
+                            throw new DeviceException(pRail.Device(), string.Format(MidaTra.Properties.Messages.Exception_DeplacementMoteurHorsCourse, pRail.Device().Address(), (currentPos + nextStep)));
 
-                        pRail.Goto(gotoPos, (short)0, (short)0, 0);
+                        pRail.Goto(gotoPos, 0, 0, 0);
                         WaitAxis(pRail, small, MOT_TO, 25);
                         // The position is re-read from the device, not taken as gotoPos, so the
                         // returned delta reflects the actual motion.
-                        sp = pRail.Device().Status().Position;
+                        currentPos = pRail.Device().Status().Position;
                     }
 
                     ReadOneSensorFiltered(ncell, pCallback, Config);
@@ -393,9 +392,9 @@ namespace MidaTra.AldetiaRewrite
                 this.HandleCOMException(e, pRail, null);
             }
 
-            // If the target was reached without moving, startPos and sp both stay at -99999 and
+            // If the target was reached without moving, startPos and currentPos both stay at -99999 and
             // the result is 0.
-            return (startPos - sp);
+            return (startPos - currentPos);
         }
 
         /// <summary>
@@ -442,11 +441,11 @@ namespace MidaTra.AldetiaRewrite
         /// <summary>
         /// Turn the Device out of sequence.
         /// </summary>
-        /// <param name="ad">.</param>
+        /// <param name="address">.</param>
         /// <param name="signedsteps">.</param>
-        public void TurnDevice(byte ad, int signedsteps, int lowlimit = 0, int highlimit = 0)
+        public void TurnDevice(byte address, int signedsteps, int lowlimit = 0, int highlimit = 0)
         {
-            IATBDevice dev = MidatraModules.Instance.CreateDeviceForAldetia("SmartDRIVE", string.Empty, ad);
+            IATBDevice dev = MidatraModules.Instance.CreateDeviceForAldetia("SmartDRIVE", string.Empty, address);
 
             ISDRVTrajectory trj = dev as ISDRVTrajectory;
 
@@ -464,7 +463,7 @@ namespace MidaTra.AldetiaRewrite
                         target = highlimit;
                 }
 
-                trj.Goto(target, (short)0, (short)0, 0);
+                trj.Goto(target, 0, 0, 0);
                 // CELL_IN is used here as the wait argument.
                 trj.Wait(CELL_IN);
             }
@@ -478,9 +477,9 @@ namespace MidaTra.AldetiaRewrite
         /// Goto the Device out of sequence.
         /// </summary>
         /// <param name="dev"></param>
-        /// <param name="ad">.</param>
-        /// <param name="s">.</param>
-        public void GotoDevice(IATBDevice dev, byte ad, int s)
+        /// <param name="address">.</param>
+        /// <param name="position">.</param>
+        public void GotoDevice(IATBDevice dev, byte address, int position)
         {
             ISDRVTrajectory trj = dev as ISDRVTrajectory;
 
@@ -488,8 +487,8 @@ namespace MidaTra.AldetiaRewrite
             {
                 // Readdresses the caller's device object before moving; the change persists after
                 // the call.
-                dev.SetAddress(ad);
-                trj.Goto(s, (short)0, (short)0, 0);
+                dev.SetAddress(address);
+                trj.Goto(position, 0, 0, 0);
                 trj.Wait(CELL_IN);
             }
             catch (System.Runtime.InteropServices.COMException e)
@@ -517,7 +516,7 @@ namespace MidaTra.AldetiaRewrite
                 if (timeout != 0)
                 {
                     if ((DateTime.Now - startTime).TotalMilliseconds > timeout)
-                        CreateError(-2147211452);
+                        CreateError(ZalvariaDeviceInterceptor.E_TIMEOUT);
                 }
 
                 // In small mode, a low word of all ones in the position is treated as a locked
@@ -590,7 +589,7 @@ namespace MidaTra.AldetiaRewrite
                 case (int)CYAct.ACT_ABORT:
                     message = Messages.Operationcancelled;
                     break;
-                case -2147211452:
+                case ZalvariaDeviceInterceptor.E_TIMEOUT:
                     message = Messages.Timeout;
                     break;
                 case (int)CYErr.E_SENSORLOST:

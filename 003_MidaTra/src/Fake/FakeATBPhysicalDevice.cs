@@ -113,7 +113,7 @@ namespace MidaTra.Fake
         unsafe private byte* responseDAT;// Device raw response - buffer
         private int[] parameters = new int[1000];
         private FakeMotor motor;
-        private int mode = 3;
+        private int mode = (int)SDRVMode.Advanced;
 
         private bool disposed = false;
         private Random rnd = new Random();
@@ -208,9 +208,9 @@ namespace MidaTra.Fake
             {
                 case RSTSTA:
                     {
-                        short rspTAG = (short)10;
-                        short rspDAT1 = (short)-100;
-                        short rspDAT2 = (short)-400;
+                        short rspTAG = 10;
+                        short rspDAT1 = -100;
+                        short rspDAT2 = -400;
                         (*status).RspTAG = rspTAG;
                         (*status).RspDAT = ((ushort)rspDAT1 << 16) | (ushort)rspDAT2;
                         return 0;
@@ -258,7 +258,7 @@ namespace MidaTra.Fake
         public int GetPar32(short index)
         {
             CheckAdress();
-            return (int)parameters[index];
+            return parameters[index];
         }
 
         public IATBDeviceInfo Identify()
@@ -386,7 +386,7 @@ namespace MidaTra.Fake
             // This returns a copy with Mode forced to 3. The shared status block keeps Mode 0, so
             // StatusPtr readers see a different value.
             SDRVStatus status = (SDRVStatus)Marshal.PtrToStructure((IntPtr)this.status, typeof(SDRVStatus));
-            status.Mode = 3;
+            status.Mode = (short)SDRVMode.Advanced;
             return status;
         }
 
@@ -423,10 +423,10 @@ namespace MidaTra.Fake
         {
             CheckAdress();
 
-            // The limits are inclusive: parameters[26] is the minimum and parameters[28] the
+            // The limits are inclusive: INTER_POS_MIN is the minimum and INTER_POS_MAX the
             // maximum. Every parameter starts at 0, so only position 0 is accepted until both
             // limits are set.
-            if (pos > parameters[28] || pos < parameters[26])
+            if (pos > parameters[(int)SDRVPars.INTER_POS_MAX] || pos < parameters[(int)SDRVPars.INTER_POS_MIN])
                 throw new COMException("invalid position", unchecked((int)0x80042727));
 
             motor.Start(pos, vel, acc, timeout);
@@ -488,12 +488,9 @@ namespace MidaTra.Fake
         public void SetOutputs(byte outSet, byte outClr)
         {
             CheckAdress();
-            int iOutSet = outSet;
-            int iClrOut = outClr;
             // Clear is applied before set, so a bit named in both ends up set. For example,
             // outputs 0110 with clear 0010 and set 0001 gives 0101.
-            int outWord = (int)(outputs & ~iClrOut | iOutSet);
-            outputs = (byte)outWord;
+            outputs = (byte)(outputs & ~outClr | outSet);
         }
         #endregion
 
