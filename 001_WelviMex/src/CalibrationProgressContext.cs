@@ -1,9 +1,3 @@
-using System.Net.Sockets;
-using WelviMex.Services;
-using MidaTra.AldetiaRewrite;
-using WelviMex.Properties;
-using WelviMex.Hardware;
-
 namespace WelviMex
 {
     public class CellValues
