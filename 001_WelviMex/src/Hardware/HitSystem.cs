@@ -265,7 +265,7 @@ namespace WelviMex.Hardware
                 tete.LaserActif = tete.LaserActifInitial;
                 // LaserActif 4 selects the red table and anything else the green one; a head
                 // missing from the table keeps its current calibration.
-                var dict = tete.LaserActif == 4 ? calibrationRouges : calibrationVertes;
+                var dict = tete.LaserActif == CouleurLaser.ROUGE ? calibrationRouges : calibrationVertes;
                 tete.GoToCalibration((dict.ContainsKey(tete) ? dict[tete] : tete.GetCalibrationCourante()), null);
             }
         }

@@ -26,7 +26,7 @@ namespace WelviMex.Hardware.Impl
             // The motor is only initialised when the stepper is a StepperSmartDrive.
             if (TranslationStepper as StepperSmartDrive != null)
                 (TranslationStepper as StepperSmartDrive).Init(
-                    GlobalConfiguration.Instance.RailVelocity, 40, xCurIdle, xCurRun, (short)xCurMax, (short)xCurAcc);
+                    GlobalConfiguration.Instance.RailVelocity, HomeSwitchOffset, xCurIdle, xCurRun, (short)xCurMax, (short)xCurAcc);
         }
 
         public override bool IsMobile

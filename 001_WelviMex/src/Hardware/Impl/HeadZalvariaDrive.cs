@@ -33,7 +33,7 @@ namespace WelviMex.Hardware.Impl
             // otherwise the X motor keeps its previous settings.
             if (TranslationStepper as StepperZalvariaDrive != null)
                 (TranslationStepper as StepperZalvariaDrive).Init(
-                    GlobalConfiguration.Instance.RailVelocity, 40, xCurIdle, xCurRun, (short)xCurMax, (short)xCurAcc);
+                    GlobalConfiguration.Instance.RailVelocity, HomeSwitchOffset, xCurIdle, xCurRun, (short)xCurMax, (short)xCurAcc);
         }
 
         public override void InitEncoder()

@@ -13,7 +13,7 @@ namespace WelviMex.Hardware.Impl
     public abstract class SmartSensor : ISmartSensor
     {
         private const int SENSOR_ADDRESS = 16;
-        private static IATBDevice sensorDevice = MidatraModules.Instance.CreateDeviceForAldetia("Generic", string.Empty, 16);
+        private static IATBDevice sensorDevice = MidatraModules.Instance.CreateDeviceForAldetia("Generic", string.Empty, SENSOR_ADDRESS);
         private bool[] cellReverses;
         private SmartCellReading[] cellReadings;
         private int nbsamp;

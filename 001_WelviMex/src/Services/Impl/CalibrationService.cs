@@ -335,7 +335,7 @@ namespace WelviMex.Services.Impl
             var scanProgress = new ScanProgress(progress);
             if (ncyc == 0)
             {
-                scanProgress.OnProgressEX(Environment.NewLine + laserHead.TypeTete + " " + ((couleur & 4) != 0 ? Messages.CouleurLaser_Rou : Messages.CouleurLaser_Ver) + Environment.NewLine);
+                scanProgress.OnProgressEX(Environment.NewLine + laserHead.TypeTete + " " + ((couleur & CouleurLaser.ROUGE) != 0 ? Messages.CouleurLaser_Rou : Messages.CouleurLaser_Ver) + Environment.NewLine);
             }
             scanProgress.OnProgressEX(string.Format("Iteration {0} - ", ncyc + 1 ));
             var isXM = laserHead is HeadXM;
@@ -717,8 +717,8 @@ namespace WelviMex.Services.Impl
                 var list = new List<Calibration>();
                 // Index 0 holds the colour-4 calibration and index 1 the colour-2 one; in
                 // AlignCellulesFantomeInternal bit 4 is the red laser.
-                list.Add(h.GetCalibration(4));
-                list.Add(h.GetCalibration(2));
+                list.Add(h.GetCalibration(CouleurLaser.ROUGE));
+                list.Add(h.GetCalibration(CouleurLaser.VERT));
                 res.Add(h, list);
             }
             return res;

@@ -358,7 +358,7 @@ namespace WelviMex.Services.Impl
 
                 if (laserHead.LaserActif == 0)
                 {
-                    laserHead.LaserActif = laserHead.OnlyOneDiode == 2 ? (Byte)2 : (Byte)4;
+                    laserHead.LaserActif = laserHead.OnlyOneDiode == 2 ? CouleurLaser.VERT : CouleurLaser.ROUGE;
                 }
             }
 

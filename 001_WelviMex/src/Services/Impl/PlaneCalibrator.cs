@@ -400,7 +400,7 @@ public class PlaneCalibrator : IPlaneCalibrator
         tiltMotor.ReadDevice();
         smartSens.Setup();
 
-        progressUpdate(Environment.NewLine + head.TypeTete + " " + ((color & 4) != 0 ? Messages.CouleurLaser_Rou : Messages.CouleurLaser_Ver) + Environment.NewLine);
+        progressUpdate(Environment.NewLine + head.TypeTete + " " + ((color & CouleurLaser.ROUGE) != 0 ? Messages.CouleurLaser_Rou : Messages.CouleurLaser_Ver) + Environment.NewLine);
 
         // Repeats after the user has moved the laser box, because intermediateCalibration returns
         // false in that case.
