@@ -692,7 +692,7 @@ internal abstract class Head : ILaserHead
                     var WaitingXfromEncoder = XFromEncoderRounded;
 
                     // Laisser la machine de service se stabiliser
-                    Thread.Sleep(TiltAndRotationVelocity);
+                    Thread.Sleep(100);
 
                     // actualisation de l'erreur de position
                     deplErreur = xTarget - XFromEncoderRounded;

@@ -673,8 +673,8 @@ public class PlaneCalibrator : IPlaneCalibrator
         progressUpdate(Environment.NewLine + $"Final calibration {result.X,5} {result.Tilt,5} {result.Rotation,5}");
         printDistances();
 
-        // Pause before returning; it reuses RotShift (500) as milliseconds.
-        Thread.Sleep(RotShift);
+        // Pause before returning.
+        Thread.Sleep(500);
 
         return result;
     }
