@@ -17,9 +17,7 @@ namespace WelviMex.Hardware
             // are the reading.
             if ((val & 1) == 0)
             {
-                short rval = (short)(val >> 1);
-
-                _mBuffer.Add(rval);
+                _mBuffer.Add(val >> 1);
             }
         }
 

@@ -1144,7 +1144,7 @@ internal abstract class Head : ILaserHead
         get => laserActif;
         set
         {
-            LaserActifInitial = (byte)((int)value & (int)Couleur.Both);
+            LaserActifInitial = (byte)(value & (int)Couleur.Both);
             LaserActif = value;
         }
     }

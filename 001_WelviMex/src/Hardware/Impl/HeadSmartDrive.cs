@@ -39,7 +39,7 @@ namespace WelviMex.Hardware.Impl
             TranslationStepper.WaitDone(null);
             // Converts the midpoint from steps to encoder counts, so that the origin becomes
             // mid-rail.
-            int cd = (int)(((double)TranslationStepper.MiddleOfRange * EchCodeur) / TranslationScale);
+            int cd = (int)((TranslationStepper.MiddleOfRange * EchCodeur) / TranslationScale);
             // This assumes the stepper is at step 0 once WaitDone returns, unlike HeadZalvariaDrive,
             // which corrects with the current position.
             CodeurOffsetOrigine = TranslationStepper.ReadEncoder() + cd;

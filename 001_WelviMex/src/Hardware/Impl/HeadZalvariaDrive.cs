@@ -41,7 +41,7 @@ namespace WelviMex.Hardware.Impl
             TranslationStepper.WaitDone(null);
             // Converts the range midpoint from motor steps to encoder counts, so the encoder
             // origin sits at mid-rail rather than at home.
-            int cd = (int)((((double)TranslationStepper.MiddleOfRange) * EchCodeur) / TranslationScale);
+            int cd = (int)((TranslationStepper.MiddleOfRange * EchCodeur) / TranslationScale);
             int c = TranslationStepper.ReadEncoder();
             int v = TranslationStepper.ReadPosition();
             // Adds the current encoder-to-step offset (c - v) so that XFromEncoder reads zero when
