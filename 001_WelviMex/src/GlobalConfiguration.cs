@@ -106,10 +106,9 @@ namespace WelviMex
 
         private string GenerateCoordinateFormat()
         {
-            string s = "0.";
             // Example: 2 decimals gives "0.00", 0 gives "0."; below -2 the width is negative and
             // this throws.
-            return s.PadRight(coordinatesDecimals + 2, '0');
+            return "0.".PadRight(coordinatesDecimals + 2, '0');
         }
     }
 }

@@ -27,7 +27,6 @@ namespace WelviMex
 
         public LegacyLinearization(ILaserHead head)
         {
-            var cfgServ = ServiceFactory.Instance.GetConfigurationService();
             _head = head;
         }
 
@@ -175,11 +174,10 @@ namespace WelviMex
             IList<double> xList = new List<double>();
             IList<double> yList = new List<double>();
             var nbpts = resultats.GetLength(0);
-            var resultatsOfGivenHeadForGivenType = resultats;
             for (var i = 0; i < nbpts; ++i)
             {
-                xList.Add(resultatsOfGivenHeadForGivenType[i, 3]);
-                yList.Add(resultatsOfGivenHeadForGivenType[i, 5]);
+                xList.Add(resultats[i, 3]);
+                yList.Add(resultats[i, 5]);
             }
             // Fits column 5 against column 3, so DirectLinearization maps a column-3 value to a
             // column-5 value.
@@ -199,8 +197,7 @@ namespace WelviMex
             var ydataMatrix = Matrix<double>.Build.Dense(dataLength, 1, ydata);
             var arrayDataMatrix = Matrix<double>.Build.Dense(dataLength, degree + 1);
 
-            var ballOfOnes = FilledArray(dataLength, 1.0);
-            arrayDataMatrix.SetColumn(0, ballOfOnes);
+            arrayDataMatrix.SetColumn(0, FilledArray(dataLength, 1.0));
 
             for (int i = 0; i < degree; i++)
             {

@@ -40,8 +40,7 @@ internal abstract class Head : ILaserHead
     /// </summary>
     public void RaiseStatutTeteChangeEvent()
     {
-        var changeHandler = HeadStatusChangeSystemEvent;
-        changeHandler?.Invoke(this);
+        HeadStatusChangeSystemEvent?.Invoke(this);
     }
 
     #region Constructor
@@ -1308,14 +1307,12 @@ internal abstract class Head : ILaserHead
 
     public void ModulationOn()
     {
-        var nouveauLaser = (byte)(LaserActif | (byte)Couleur.Modulation);
-        LaserActif = nouveauLaser;
+        LaserActif = (byte)(LaserActif | (byte)Couleur.Modulation);
     }
 
     public void ModulationOff()
     {
-        var nouveauLaser = (byte)(LaserActif & ~(byte)Couleur.Modulation);
-        LaserActif = nouveauLaser;
+        LaserActif = (byte)(LaserActif & ~(byte)Couleur.Modulation);
     }
 
     #endregion

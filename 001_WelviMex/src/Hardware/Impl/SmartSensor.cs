@@ -106,8 +106,7 @@ namespace WelviMex.Hardware.Impl
                 int shift = 0;
                 foreach (int cellChannel in CellChannels)
                 {
-                    var channel = cellChannel;
-                    data += channel << shift;
+                    data += cellChannel << shift;
                     shift += 8;
                 }
             }

@@ -114,8 +114,7 @@ namespace WelviMex.Hardware.Impl
                         _cacheIsValid = false;
                 }
             } catch (TargetInvocationException e) {
-                var innerException = e.InnerException;
-                HandleException(innerException);
+                HandleException(e.InnerException);
             }
             return false;
         }
@@ -149,8 +148,7 @@ namespace WelviMex.Hardware.Impl
         /// </summary>
         public bool GoToRelative(int steps, short vel = 0)
         {
-            var idxsPos = Position + steps;
-            return GoTo(idxsPos, vel);
+            return GoTo(Position + steps, vel);
         }
 
         /// <summary>

@@ -393,38 +393,32 @@ namespace WelviMex.Services.Impl
                             // 0;0 line set a version below 2.1.
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 50 : Custom Coordinate System is deprecated");
-                            AxeEnum axe = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
-                            CustomX = axe;         
+                            CustomX = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
                             break;
                         case 51:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 51 : Custom Coordinate System is deprecated");
-                            bool inverse = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
-                            CustomXInverse = inverse;
+                            CustomXInverse = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
                             break;
                         case 52:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 52 : Custom Coordinate System is deprecated");
-                            var axe1 = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
-                            CustomY = axe1;
+                            CustomY = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
                             break;
                         case 53:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 53 : Custom Coordinate System is deprecated");
-                            var inverse1 = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
-                            CustomYInverse = inverse1;
+                            CustomYInverse = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
                             break;
                         case 54:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 54 : Custom Coordinate System is deprecated");
-                            var axe2 = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
-                            CustomZ = axe2;
+                            CustomZ = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
                             break;
                         case 55:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 55 : Custom Coordinate System is deprecated");
-                            var inverse2 = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
-                            CustomZInverse = inverse2;
+                            CustomZInverse = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
                             break;
                    }
                    break;

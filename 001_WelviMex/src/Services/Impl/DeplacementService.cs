@@ -211,8 +211,7 @@ namespace WelviMex.Services.Impl
 
         public Double getCurrentPosition(AxeEnum axe)
         {
-            IHitSystem hitSystem = HitSystem.Instance;
-            return getCurrentPosition(hitSystem.CoordinateSystem, axe);
+            return getCurrentPosition(HitSystem.Instance.CoordinateSystem, axe);
         }
 
         /// <summary>

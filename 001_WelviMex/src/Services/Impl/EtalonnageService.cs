@@ -133,11 +133,10 @@ namespace WelviMex.Services.Impl
             laserHead.TiltToCalibration();
             laserHead.RotToCalibration();
             laserHead.moveToMechanicalZero(false);
-            Boolean result = true;
 
             linearizationDevice.WaitDone(null);
             laserHead.Translation.WaitDone();
-            return result;
+            return true;
         }
 
         /// <summary>

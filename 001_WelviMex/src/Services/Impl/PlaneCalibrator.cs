@@ -722,10 +722,8 @@ public class PlaneCalibrator : IPlaneCalibrator
 
         cpContext.Fil = s;
 
-        bool result = progress(ref cpContext);
-
         // The callback returning true means the user cancelled.
-        if (result) throw new InterruptedException();
+        if (progress(ref cpContext)) throw new InterruptedException();
     }
 
     private bool progressUpdate(int n)
