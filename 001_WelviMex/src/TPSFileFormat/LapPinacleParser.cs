@@ -25,14 +25,14 @@ namespace WelviMex.TPSFileFormat
             // This culture is only a fallback, used when the fixed MMddyy-style formats do not
             // match.
             CultureInfo ci = CultureInfo.CreateSpecificCulture(source.DateFormat.ToUpper().StartsWith("M") ? "en-US" : "fr-FR");
-            using (StreamReader steamReader = new StreamReader(new MemoryStream(fileContent), Encoding.UTF8))
+            using (StreamReader streamReader = new StreamReader(new MemoryStream(fileContent), Encoding.UTF8))
             {
                 // Expected line order: id, "Name,First" or "Name^First", birth date, plan
                 // date/time, comment, then x,y,z lines. A short file makes ReadLine return null
                 // and the parse throws.
-                unPlan.PlanPatient.TpsId = Tools.Cleaner(steamReader.ReadLine().Trim());
+                unPlan.PlanPatient.TpsId = Tools.Cleaner(streamReader.ReadLine().Trim());
 
-                string coupled = steamReader.ReadLine().Trim();
+                string coupled = streamReader.ReadLine().Trim();
                 int commaIndex = coupled.IndexOfAny(",^".ToCharArray());
                 if (commaIndex != -1)
                 {
@@ -50,7 +50,7 @@ namespace WelviMex.TPSFileFormat
                 // example, 30 becomes 1930 once the current year is below 2030.
                 culture.Calendar.TwoDigitYearMax = DateTime.Now.Year;
 
-                string dateNaissance= steamReader.ReadLine();
+                string dateNaissance= streamReader.ReadLine();
                 if (DateTime.TryParseExact(dateNaissance, "MMddyy", culture, DateTimeStyles.None, out DateTime dateValue) ||
                     DateTime.TryParse(dateNaissance, ci, DateTimeStyles.None, out dateValue))
                 {
@@ -61,7 +61,7 @@ namespace WelviMex.TPSFileFormat
                     unPatient.DateOfBirth = null;
                 }
 
-                string dateHeure= steamReader.ReadLine().Trim();
+                string dateHeure= streamReader.ReadLine().Trim();
                 if (DateTime.TryParseExact(dateHeure, "MMddyyHHmmss",culture,DateTimeStyles.None,out DateTime dateTimeValue) ||
                     DateTime.TryParse(dateHeure, ci, DateTimeStyles.None, out dateTimeValue))
                 {
@@ -73,14 +73,14 @@ namespace WelviMex.TPSFileFormat
                     unPlan.PlanDate = DateTime.Now;
                 }
 
-                string commentaire= steamReader.ReadLine();
+                string commentaire= streamReader.ReadLine();
                 unPlan.Comment = Tools.Cleaner(commentaire);
 
                 // Lines that do not have exactly three comma fields are skipped. An unparsable
                 // coordinate becomes 0 with a warning but is still added.
                 do
                 {
-                    string line = steamReader.ReadLine() ?? string.Empty;
+                    string line = streamReader.ReadLine() ?? string.Empty;
                     string[] tabTxt = line.Split(",".ToCharArray());
                     if (tabTxt.Length == 3)
                     {
@@ -104,7 +104,7 @@ namespace WelviMex.TPSFileFormat
                         unePosition.Comment = string.Empty;
                         champ.Positions.Add(unePosition);
                     }
-                } while (!steamReader.EndOfStream);
+                } while (!streamReader.EndOfStream);
             }
 
             return unPlan;

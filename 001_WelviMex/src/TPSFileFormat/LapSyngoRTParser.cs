@@ -26,16 +26,16 @@ namespace WelviMex.TPSFileFormat
             unPlan.PlanPatient = unPatient;
             unPlan.PlanDate = DateTime.Now;
 
-            using (StreamReader steamReader = new StreamReader(new MemoryStream(fileContent), Encoding.UTF8))
+            using (StreamReader streamReader = new StreamReader(new MemoryStream(fileContent), Encoding.UTF8))
             {
                 try
                 {
                     // The first line must be exactly the marker; anything else is rejected.
-                    if (!steamReader.ReadLine().Trim().Equals(IDENTIFIANT_FICHIER_SYNGORT))
+                    if (!streamReader.ReadLine().Trim().Equals(IDENTIFIANT_FICHIER_SYNGORT))
                         throw new TpsException("This file is not a DIACOR file");
 
                     //Champs Patient
-                    string nomPrenom = steamReader.ReadLine().Trim();
+                    string nomPrenom = streamReader.ReadLine().Trim();
  
                     unPatient.Name = nomPrenom;
                     // The full line is kept as the name unless it splits into exactly two parts.
@@ -46,18 +46,18 @@ namespace WelviMex.TPSFileFormat
                         unPatient.Name = tabNomPrenom[0].Trim();
                     }
 
-                    string txtNumeroDossier = steamReader.ReadLine().Trim();
+                    string txtNumeroDossier = streamReader.ReadLine().Trim();
                     // A format string without placeholders returns the text unchanged, but braces
                     // in the id make Format throw.
                     unPatient.TpsId = Tools.Cleaner(string.Format(CultureInfo.InvariantCulture, txtNumeroDossier));
 
                     //Champ du plan
-                    unPlan.PlanDate = DateTime.TryParse(steamReader.ReadLine(), CultureInfo.CreateSpecificCulture(source.DateFormat.ToUpper().StartsWith("M") ? "en-US" : "fr-FR"), DateTimeStyles.None, out DateTime datePlan) ? datePlan : DateTime.Now;
+                    unPlan.PlanDate = DateTime.TryParse(streamReader.ReadLine(), CultureInfo.CreateSpecificCulture(source.DateFormat.ToUpper().StartsWith("M") ? "en-US" : "fr-FR"), DateTimeStyles.None, out DateTime datePlan) ? datePlan : DateTime.Now;
 
                     // Ligne de la mesure
-                    string nomChamp = steamReader.ReadLine().Trim();
+                    string nomChamp = streamReader.ReadLine().Trim();
                     unChamp.TpsId = nomChamp;
-                    string line = steamReader.ReadLine().Trim();
+                    string line = streamReader.ReadLine().Trim();
 
 
                     Position unePosition = ConstruitPosition(line, unChamp);
