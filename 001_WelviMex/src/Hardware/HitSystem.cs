@@ -115,7 +115,7 @@ namespace WelviMex.Hardware
 
         private void Initialisation(ICollection<ILaserHead> tetes, bool skiphoming, ProgressDelegate progress = null)
         {
-            double aCal = 0;
+            double progressValue = 0;
             // Each head-and-step pair adds 100 / (heads × 3) percent, so 2 heads advance the
             // progress by 16.67 each time and end at 100; an empty collection divides by zero and
             // gives infinity.
@@ -137,8 +137,8 @@ namespace WelviMex.Hardware
                         Log.Error(exc.Message);
                     }
 
-                    aCal += coef;
-                    progress?.Invoke((int)aCal);
+                    progressValue += coef;
+                    progress?.Invoke((int)progressValue);
                 }
             }
             GoToCalibration(tetes);
@@ -147,8 +147,8 @@ namespace WelviMex.Hardware
         public void ReInitialisationTete(ProgressDelegate progress, ILaserHead laserHead, bool skiphmg = false)
         {
             Log.Warn($"<<< {laserHead.TypeTete} reinitialization, homing={!skiphmg}");
-            ICollection<ILaserHead> htgs = new List<ILaserHead> { laserHead };
-            Initialisation(htgs, skiphmg, progress);
+            ICollection<ILaserHead> heads = new List<ILaserHead> { laserHead };
+            Initialisation(heads, skiphmg, progress);
             Log.Info(laserHead.TypeTete + " reinitialized >>>");
         }
 

@@ -34,24 +34,24 @@ namespace WelviMex.TPS
                 DirectoryInfo di = new DirectoryInfo(SourceDefinition.Directory);
                 FileInfo[] fi = di.GetFiles();
 
-                IList<TpsFileInfo> tmpRes = new List<TpsFileInfo>();
+                IList<TpsFileInfo> result = new List<TpsFileInfo>();
                 foreach (FileInfo info in fi)
                 {
-                    TpsFileInfo buf = new TpsFileInfo();
-                    buf.Filename = info.Name;
-                    buf.LastModificationDate = info.LastWriteTime;
-                    buf.IsDirectory = false;
-                    buf.Size = info.Length;
+                    TpsFileInfo tpsFile = new TpsFileInfo();
+                    tpsFile.Filename = info.Name;
+                    tpsFile.LastModificationDate = info.LastWriteTime;
+                    tpsFile.IsDirectory = false;
+                    tpsFile.Size = info.Length;
 
                     // A file is listed unless allfiles is set only while its archive bit is on;
                     // RetrieveFile clears the bit, so a fetched file drops out of the default
                     // list.
                     if (allfiles || (info.Attributes & FileAttributes.Archive) != 0)
                     {
-                        tmpRes.Add(buf);
+                        result.Add(tpsFile);
                     }
                 }
-                return tmpRes;
+                return result;
             }
             catch (IOException ex)
             {
@@ -62,11 +62,11 @@ namespace WelviMex.TPS
 
         public override byte[] RetrieveFile(string filename)
         {
-            string n = System.IO.Path.Combine(SourceDefinition.Directory, filename);
+            string path = System.IO.Path.Combine(SourceDefinition.Directory, filename);
 
             try
             {
-                System.IO.FileInfo fi = new System.IO.FileInfo(n);
+                System.IO.FileInfo fi = new System.IO.FileInfo(path);
                 // The bit is cleared before reading, so a failed read still hides the file from
                 // the default list.
                 fi.Attributes &= ~System.IO.FileAttributes.Archive;
@@ -78,7 +78,7 @@ namespace WelviMex.TPS
 
             try
             {
-                return System.IO.File.ReadAllBytes(n);
+                return System.IO.File.ReadAllBytes(path);
             }
             catch (IOException ex)
             {

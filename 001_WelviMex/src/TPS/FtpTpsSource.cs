@@ -240,7 +240,7 @@ namespace WelviMex.TPS
 
         internal FileStruct[] GetList(string[] detailsRecords)
         {
-            List<FileStruct> directoryStructs = new List<FileStruct>();
+            List<FileStruct> fileStructs = new List<FileStruct>();
 
             // The style is taken from the first recognizable line, and only lines of that same
             // style are parsed; the others are logged and dropped.
@@ -259,26 +259,26 @@ namespace WelviMex.TPS
                         {
                             try
                             {
-                                FileStruct currentDirectory = new FileStruct();
-                                currentDirectory.Name = "..";
+                                FileStruct fileStruct = new FileStruct();
+                                fileStruct.Name = "..";
 
                                 switch (fileStyle)
                                 {
                                     case FileListStyle.UnixStyle:
                                         offsets = GuessFieldsSizeFromUnixStyleRecord(record);
-                                        currentDirectory = ParseFileStructFromUnixStyleRecord(record, offsets);
+                                        fileStruct = ParseFileStructFromUnixStyleRecord(record, offsets);
                                         break;
                                     case FileListStyle.WindowsStyle:
                                         offsets = GuessFieldsSizeFromWindowsStyleRecord(record);
-                                        currentDirectory = ParseFileStructFromWindowsStyleRecord(record, offsets);
+                                        fileStruct = ParseFileStructFromWindowsStyleRecord(record, offsets);
                                         break;
                                 }
 
                                 // Directories and dot-files, including "." and "..", are excluded,
                                 // so only plain files are returned.
-                                if (!currentDirectory.IsDirectory && !currentDirectory.Name.StartsWith("."))
+                                if (!fileStruct.IsDirectory && !fileStruct.Name.StartsWith("."))
                                 {
-                                    directoryStructs.Add(currentDirectory);
+                                    fileStructs.Add(fileStruct);
                                 }
                             }
                             catch (TpsException ex)
@@ -298,7 +298,7 @@ namespace WelviMex.TPS
                 log.WarnFormat("FTP GetList: unknown list format for {0}", detailsRecords);
             }
 
-            return directoryStructs.ToArray();
+            return fileStructs.ToArray();
         }
 
         /// <summary>

@@ -755,18 +755,18 @@ internal abstract class Head : ILaserHead
 
     public void moveToMechanicalZero(bool xonly = false)
     {
-        bool xyz = hasTiltAndRotation && !xonly;
+        bool withTiltAndRotation = hasTiltAndRotation && !xonly;
         // All axes are started together before any wait, so they move in parallel. xonly limits
         // the move to the rail.
         TranslationStepper.TryGotoNowait(TranslationStepper.MiddleOfRange);
-        if (xyz)
+        if (withTiltAndRotation)
         {
             TiltStepper.TryGotoNowait(TiltStepper.MiddleOfRange);
             RotationStepper.TryGotoNowait(RotationStepper.MiddleOfRange);
         }
 
         TranslationStepper.WaitDone();
-        if (xyz)
+        if (withTiltAndRotation)
         {
             TiltStepper.WaitDone();
             RotationStepper.WaitDone();

@@ -219,17 +219,17 @@ namespace WelviMex.Hardware.Impl
         {
             if (this._cacheIsValid)
                 return;
-            var now = DateTime.Now;
+            var start = DateTime.Now;
             do
             {
-                var dateTime = DateTime.Now;
-                if ((dateTime - now).TotalMilliseconds > 45000.0)
+                var passStart = DateTime.Now;
+                if ((passStart - start).TotalMilliseconds > 45000.0)
                 {
                     OnFailure(FailureReason.TimeoutOnAction);
                     throw new HardwareException(string.Format(Messages.Exception_LeDevNeRepPas, Address));
                 }
                 ReadDevice();
-                while ((DateTime.Now - dateTime).TotalMilliseconds < 100.0)
+                while ((DateTime.Now - passStart).TotalMilliseconds < 100.0)
                 {
                     if (callback != null)
                     {
@@ -281,13 +281,13 @@ namespace WelviMex.Hardware.Impl
 
         internal short GetPar(ATBLib.SDRVPars param)
         {
-            short num = 0;
+            short value = 0;
             try
             {
-                num = Device.GetPar((short)param);
+                value = Device.GetPar((short)param);
             }
             catch (Exception e) { HandleException(e); }
-            return num;
+            return value;
         }
 
         internal abstract void SavePars();
@@ -311,11 +311,10 @@ namespace WelviMex.Hardware.Impl
         internal byte GetOutputs()
         {
             byte rstate = 0;
-            byte state2 = 0, state3 = 0, state4 = 0;
             try
             {
                 // Only the first refreshed state byte is returned, as the output state.
-                Device.Refresh(0, 0, 0, 0, out rstate, out state2, out state3, out state4);
+                Device.Refresh(0, 0, 0, 0, out rstate, out _, out _, out _);
             }
             catch (Exception e) { HandleException(e); }
             return rstate;

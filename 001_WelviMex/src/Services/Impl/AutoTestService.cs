@@ -117,15 +117,15 @@ internal class AutoTestService : IAutoTestService
         {
             // Mesure de ce que la tete pense etre sa position par rapport au codeur absolu
             // electronique
-            foreach (var moteurX in tetes)
+            foreach (var tete in tetes)
             {
                 //Rail - position electronique du codeur absolu en PAS
-                var pX = (moteurX.Translation.ReadPosition() - moteurX.Translation.MiddleOfRange) /
-                         moteurX.TranslationScale;
+                var pX = (tete.Translation.ReadPosition() - tete.Translation.MiddleOfRange) /
+                         tete.TranslationScale;
 
                 // Rail - codeur optique - position electronique du codeur absolu en PAS
                 double deltaX =
-                    ((moteurX.XFromEncoderRounded / moteurX.XScale) - pX);
+                    ((tete.XFromEncoderRounded / tete.XScale) - pX);
 
                 tw.Write($"{pX};{deltaX};");
             }

@@ -550,7 +550,7 @@ namespace WelviMex.Services.Impl
                 var Position = new int[cyAlignConfig.NbScanPoints];
                 var Value = new int[cyAlignConfig.NbScanPoints];
                 int maxrange;
-                int noCellsNo = 0;
+                int failedReads = 0;
                 int firstValue = 0;
                 for (maxrange = 0;
                     maxrange < cyAlignConfig.NbScanPoints;
@@ -562,7 +562,7 @@ namespace WelviMex.Services.Impl
                         // Unreadable samples are retried without moving; more than
                         // MAX_CALIB_ITERATION consecutive failures aborts the calibration. The
                         // counter resets on every good sample.
-                        if (++noCellsNo > MAX_CALIB_ITERATION)
+                        if (++failedReads > MAX_CALIB_ITERATION)
                         {
                             throw new HardwareException(Messages.Exception_CelFanNonDet);
                         }
@@ -584,7 +584,7 @@ namespace WelviMex.Services.Impl
                                 break;
                             }
                         }
-                        noCellsNo = 0;
+                        failedReads = 0;
                         Value[maxrange] = aldetia.GetCellFiltered();
                         Position[maxrange] = laserHead.XFromEncoderRounded;
                         maxrange++;
@@ -728,11 +728,11 @@ namespace WelviMex.Services.Impl
         {
             // Probes the device at address 0x10; only DeviceOfflineException is turned into false,
             // any other error propagates.
-            var rail2 = MidatraModules.Instance.CreateDevice("Generic", string.Empty, 0x10);
+            var phantomDevice = MidatraModules.Instance.CreateDevice("Generic", string.Empty, 0x10);
             var ret = true;
             try
             {
-                rail2.PingEx(0);
+                phantomDevice.PingEx(0);
             }
             catch (DeviceOfflineException e)
             {

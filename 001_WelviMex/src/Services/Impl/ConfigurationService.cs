@@ -298,11 +298,11 @@ namespace WelviMex.Services.Impl
             // must appear before head 1's lines for them to be skipped.
             if (_paramVersion <= 1.0 && idTeteOuSystem == 1)
                 return;
-            int num = Convert.ToInt32(champ[1], NumberFormatInfo.InvariantInfo);
+            int paramId = Convert.ToInt32(champ[1], NumberFormatInfo.InvariantInfo);
             switch (idTeteOuSystem)
             {
                 case 0:
-                    switch (num)
+                    switch (paramId)
                     {
                         case 0:
                             _paramVersion = Convert.ToDouble(champ[3], CultureInfo.InvariantCulture);
@@ -353,9 +353,9 @@ namespace WelviMex.Services.Impl
                                     Password = champ[9],
                                     DateFormat = champ[11]
                                 };
-                                var coordSysStr2 = champ[10].Trim();
-                                if (Position.ValidateAsACoordinateSystem(coordSysStr2)){
-                                    tpsSourceDefinition.Referentiel = coordSysStr2;
+                                var sourceCoordSysStr = champ[10].Trim();
+                                if (Position.ValidateAsACoordinateSystem(sourceCoordSysStr)){
+                                    tpsSourceDefinition.Referentiel = sourceCoordSysStr;
                                 }
                                 else {
                                     if (_paramVersion >= 2.1)
@@ -385,7 +385,7 @@ namespace WelviMex.Services.Impl
                             break;
                         case 30:
                         case 32:
-                            _hitSystem.Configure(num, champ[3]);
+                            _hitSystem.Configure(paramId, champ[3]);
                             break;
 
                         case 50:
@@ -426,7 +426,7 @@ namespace WelviMex.Services.Impl
                     // Head ids outside 1 to 11 are silently ignored, negative ids included.
                     if (idTeteOuSystem < 1 || idTeteOuSystem > 11)
                         break;
-                    switch (num)
+                    switch (paramId)
                     {
                         case 0:
                             {
@@ -441,12 +441,12 @@ namespace WelviMex.Services.Impl
                                 break;
                             }
                         default:
-                            // A head's parameter lines must come after its type line (num 0).
+                            // A head's parameter lines must come after its type line (paramId 0).
                             // Otherwise reading stops with an error.
                             if (!_hitSystem.TetesMap.ContainsKey(idTeteOuSystem))
                                 throw new Exception(string.Format(Messages.Exception_TetNonDef, idTeteOuSystem));
                             var laserHeadConf = _hitSystem.TetesMap[idTeteOuSystem];
-                            laserHeadConf.Configure(num, champ[3]);
+                            laserHeadConf.Configure(paramId, champ[3]);
                             break;
                     }
                    break;

@@ -288,7 +288,7 @@ private const string EXTENSION = "pdf";
         /// </summary>
         public List<string[]> GetHistoriqueOfDay(System.DateTime dt)
         {
-            List<string[]> date = new List<string[]>();
+            List<string[]> rows = new List<string[]>();
 
             string filename = System.IO.Path.Combine(ServiceFactory.Instance.CreateArchivageService().GetCQRep(ArchiveType.Deplacement), QALogFileName(dt));
             using (StreamReader reader = new StreamReader(filename))
@@ -297,11 +297,11 @@ private const string EXTENSION = "pdf";
                 while ((s = reader.ReadLine()) != null)
                 {
                     string[] row = s.Split(';');
-                    date.Add(row);
+                    rows.Add(row);
                 }
             }
 
-            return date;
+            return rows;
         }
 
         private string isoDistance = GlobalConfiguration.Instance.IsoDistance;

@@ -358,20 +358,20 @@ namespace WelviMex.Services.Impl
         /// </summary>
         private static Boolean isIECInverted(Position pos)
         {
-            bool red = false;
+            bool inverted = false;
             if (pos.XCoordinate != 0)
             {
-                red = pos.XCoordinate < 0;
+                inverted = pos.XCoordinate < 0;
             }
             else if (pos.YCoordinate != 0)
             {
-                red = pos.YCoordinate < 0;
+                inverted = pos.YCoordinate < 0;
             }
             else
             {
-                red = pos.ZCoordinate < 0;
+                inverted = pos.ZCoordinate < 0;
             }
-            return red;
+            return inverted;
         }
     }
 }

@@ -197,7 +197,7 @@ public class PlaneCalibrator : IPlaneCalibrator
     private void runTiltScan(int[] res)
     {
         int cnt = 1;
-        bool[] fd2 = new bool[3];
+        bool[] wasValid = new bool[3];
         int hop = 1;
         // Tilt step for one scan hop, scaled by focus distance. For example, 6 / 3000 * TiltScale
         // 50000 = 100 steps.
@@ -227,16 +227,16 @@ public class PlaneCalibrator : IPlaneCalibrator
 
             for (int i = 0; i < 3; i++)
             {
-                fd2[i] = smartSens.valid(i);
+                wasValid[i] = smartSens.valid(i);
             }
 
             for (int i = 0; i < 3; i++)
             {
                 if (!found[i])
                 {
-                    // fd2 was copied from valid(i) just above, so this only fires if validity
+                    // wasValid was copied from valid(i) just above, so this only fires if validity
                     // changes between the copy and this check.
-                    if (fd2[i] && !smartSens.valid(i))
+                    if (wasValid[i] && !smartSens.valid(i))
                     {
                         // Returns to the tilt read at the top of this pass and reacquires before
                         // the cell is tested again.
@@ -427,7 +427,6 @@ public class PlaneCalibrator : IPlaneCalibrator
                 // Check uses the longer averaged acquisition for precise residues.
                 smartSens.Acquire(ACQUISITIONSAMPLES, ACQUISITIONAVERAGED);
                 iniCenterOnCellUsingTranslation(smartSens.metric(i));
-                bool tmp;
                 do
                 {
                     if (progressUpdate(Xshift))
@@ -435,7 +434,7 @@ public class PlaneCalibrator : IPlaneCalibrator
 
                     smartSens.Acquire(ACQUISITIONSAMPLES, ACQUISITIONAVERAGED);
                 }
-                while (!CenterOnCellUsingTranslation(smartSens.metric(i), out tmp));
+                while (!CenterOnCellUsingTranslation(smartSens.metric(i), out _));
 
 
 
@@ -652,10 +651,9 @@ public class PlaneCalibrator : IPlaneCalibrator
                 case 3:
                     if (!DetectingOnAllCells())
                         throw new HardwareException(Messages.Exception_CelFanNonDet);
-                    bool tmp;
                     // Once the translation converges, the loop goes back to angle correction so
                     // residual angle errors are corrected again.
-                    if (CenterOnCellUsingTranslation((d4 + d3) / 2, out tmp))
+                    if (CenterOnCellUsingTranslation((d4 + d3) / 2, out _))
                         cnt = 0;
 
                     break;

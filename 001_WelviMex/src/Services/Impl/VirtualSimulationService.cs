@@ -216,35 +216,35 @@ namespace WelviMex.Services.Impl
             deplacement.ZCoordinate = deplacementService.getCurrentPosition(AxeEnum.Z);
 
 
-            bool AtLeastOneAxisOnLine = deplacement.XCoordinate != deplacementService.AxisNotOnLine
+            bool allAxesOnLine = deplacement.XCoordinate != deplacementService.AxisNotOnLine
                 && deplacement.YCoordinate != deplacementService.AxisNotOnLine
                 && !(deplacement.ZCoordinate == deplacementService.AxisNotOnLine);
 
-            afficheDeplacementObtenu(DateTime.Now, AtLeastOneAxisOnLine ? Messages.Journal_DeplacementTete : Messages.Journal_AtLeastOneAxisOffLine, deplacement, AtLeastOneAxisOnLine ? Color.LightGreen : Color.IndianRed);
+            afficheDeplacementObtenu(DateTime.Now, allAxesOnLine ? Messages.Journal_DeplacementTete : Messages.Journal_AtLeastOneAxisOffLine, deplacement, allAxesOnLine ? Color.LightGreen : Color.IndianRed);
         }
 
         private void GetAfficheDeplacementObtenuCasEchecDeplacement(Position deplacement, AfficheDeplacementObtenuDelegate afficheDeplacementObtenu)
         {
-            IList<ILaserHead> tetes = deplacementService.GetTetes(HitSystem.Instance, HitSystem.Instance.CoordinateSystem, AxeEnum.X);
-            AffichePositionTete(deplacement, Color.IndianRed, afficheDeplacementObtenu, tetes, AxeEnum.X);
+            IList<ILaserHead> tetesX = deplacementService.GetTetes(HitSystem.Instance, HitSystem.Instance.CoordinateSystem, AxeEnum.X);
+            AffichePositionTete(deplacement, Color.IndianRed, afficheDeplacementObtenu, tetesX, AxeEnum.X);
 
-            IList<ILaserHead> tetes2 = deplacementService.GetTetes(HitSystem.Instance, HitSystem.Instance.CoordinateSystem, AxeEnum.Y);
-            AffichePositionTete(deplacement, Color.IndianRed, afficheDeplacementObtenu, tetes2, AxeEnum.Y);
+            IList<ILaserHead> tetesY = deplacementService.GetTetes(HitSystem.Instance, HitSystem.Instance.CoordinateSystem, AxeEnum.Y);
+            AffichePositionTete(deplacement, Color.IndianRed, afficheDeplacementObtenu, tetesY, AxeEnum.Y);
 
-            IList<ILaserHead> tetes1 = deplacementService.GetTetes(HitSystem.Instance, HitSystem.Instance.CoordinateSystem, AxeEnum.Z);
-            AffichePositionTete(deplacement, Color.IndianRed, afficheDeplacementObtenu, tetes1, AxeEnum.Z);
+            IList<ILaserHead> tetesZ = deplacementService.GetTetes(HitSystem.Instance, HitSystem.Instance.CoordinateSystem, AxeEnum.Z);
+            AffichePositionTete(deplacement, Color.IndianRed, afficheDeplacementObtenu, tetesZ, AxeEnum.Z);
         }
         private void AffichePositionTete(Position deplacement, Color couleur, AfficheDeplacementObtenuDelegate afficheDeplacementObtenu, IList<ILaserHead> tetes, AxeEnum axe)
         {
 
-            string typeTete = string.Empty;
+            string message = string.Empty;
             foreach (ILaserHead tete in tetes)
             {
-                typeTete = string.Format(Messages.Journal_PositionTeteErreur, tete.TypeTete);
+                message = string.Format(Messages.Journal_PositionTeteErreur, tete.TypeTete);
                 deplacement.XCoordinate = (axe == AxeEnum.X ? deplacementService.getCurrentPosition(tete) : 0);
                 deplacement.YCoordinate = (axe == AxeEnum.Y ? deplacementService.getCurrentPosition(tete) : 0);
                 deplacement.ZCoordinate = (axe == AxeEnum.Z ? deplacementService.getCurrentPosition(tete) : 0);
-                afficheDeplacementObtenu(DateTime.Now, typeTete, deplacement, couleur);
+                afficheDeplacementObtenu(DateTime.Now, message, deplacement, couleur);
             }
         }
         
