@@ -213,7 +213,7 @@ namespace WelviMex.Services.Impl
 
             try
             {
-                IList<string[]> FieldsList = new List<string[]>();
+                IList<string[]> configLines = new List<string[]>();
                 using (StreamReader reader = new StreamReader(fileName))
                 {
                     string readLine;
@@ -227,12 +227,12 @@ namespace WelviMex.Services.Impl
                         // are kept. Blank lines become one empty field, so the Length == 0 check
                         // never skips anything itself.
                         if (first.Length > 0 && first[0] != '#')
-                            FieldsList.Add(fields);
+                            configLines.Add(fields);
                     }
                 }
-                if (FieldsList.Count > 0)
+                if (configLines.Count > 0)
                 {
-                    foreach (var item in FieldsList)
+                    foreach (var item in configLines)
                     {
                         Configuration_valeurs_config(item);
                     }
@@ -377,7 +377,7 @@ namespace WelviMex.Services.Impl
                             }
                             else
                             {
-                                log.WarnFormat("La ligne du fichier de configuration n'a pas le bon nombre de FieldsList : {0}", string.Join(";", champ));
+                                log.WarnFormat("La ligne du fichier de configuration n'a pas le bon nombre de champs : {0}", string.Join(";", champ));
                             }
                             break;
                         case 21:
