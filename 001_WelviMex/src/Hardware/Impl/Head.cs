@@ -9,7 +9,6 @@ using System.Threading;
 using System.Windows.Forms;
 using MidaTra;
 using MidaTra.Exceptions;
-using static WelviMex.Hardware.Impl.Head;
 
 namespace WelviMex.Hardware.Impl;
 
