@@ -77,7 +77,7 @@ namespace WelviMex.Hardware.Impl
 
         protected override short GetRailXVelocity()
         {
-            return 0;
+            return Velocity;
         }
 
         public override void Park()
