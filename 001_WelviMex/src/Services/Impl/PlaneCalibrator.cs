@@ -315,37 +315,37 @@ public class PlaneCalibrator : IPlaneCalibrator
         // Proportional gain in tilt steps per sensor unit, reduced for longer focus distances. For
         // example, 18 * 1000 / 3000 = 6.
         double k = TiltCentGain * 1000 / distFocus;
-        int    l;
+        int    correction;
 
-        l = (int)(smartSens.metric(ncell) * k);
+        correction = (int)(smartSens.metric(ncell) * k);
 
-        int lold = l;
+        int step = correction;
 
         progressUpdate($"({chan[ncell]})..");
 
 
-        while (smartSens.valid(ncell) && lold != 0 && l != 0)
+        while (smartSens.valid(ncell) && step != 0 && correction != 0)
         {
             progressUpdate();
-            l = (int)(smartSens.metric(ncell) * k);
+            correction = (int)(smartSens.metric(ncell) * k);
             // A sign change means the step overshot the centre. The step is halved and reversed,
             // and centring stops once the previous step is below 2.
-            if (Math.Sign(l) * Math.Sign(lold) < 0)
+            if (Math.Sign(correction) * Math.Sign(step) < 0)
             {
                 // Saturation
-                if (Math.Abs(lold) < 2)
+                if (Math.Abs(step) < 2)
                     break;
-                lold = -lold / 2;
+                step = -step / 2;
             }
 
             // The step never grows. It is kept at the smaller magnitude of the new reading or the
             // previous step.
-            if (Math.Abs(l) < Math.Abs(lold))
-                lold = l;
+            if (Math.Abs(correction) < Math.Abs(step))
+                step = correction;
 
             // The tilt direction depends on how the head is mounted. A refused move aborts with an
             // exception.
-            if (!tiltMotor.GoToRelative(head.InvertedTilt ? lold : -lold))
+            if (!tiltMotor.GoToRelative(head.InvertedTilt ? step : -step))
                 throw new HardwareException(Messages.Exception_TiltOrRotImpossible);
 
             smartSens.Acquire();
