@@ -532,7 +532,6 @@ namespace WelviMex.Services.Impl
                 // width into NbScanPoints integer steps. pas is 0 if NbScanPoints exceeds the
                 // width.
                 var halfScan = (int)(laserHead.TranslationScale * HALF_SCAN_LNG);
-                var blash = BLASH_LNG;
                 // aller chercher la cellule
                 var pas = 2 * halfScan / cyAlignConfig.NbScanPoints;
                 if (laserHead is HeadXM)
@@ -543,9 +542,9 @@ namespace WelviMex.Services.Impl
                 {
                     // Non-XM heads overshoot by BLASH_LNG units, pause, then come back, so every
                     // sample is taken moving forward and rail backlash is taken up first.
-                    XSteps(rail as ISDRVTrajectory, -halfScan - (int)(laserHead.TranslationScale * blash));
+                    XSteps(rail as ISDRVTrajectory, -halfScan - (int)(laserHead.TranslationScale * BLASH_LNG));
                     Thread.Sleep(BLASH_PAUSE);
-                    XSteps(rail as ISDRVTrajectory, (int)(laserHead.TranslationScale * blash));
+                    XSteps(rail as ISDRVTrajectory, (int)(laserHead.TranslationScale * BLASH_LNG));
                 }
                 var Position = new int[cyAlignConfig.NbScanPoints];
                 var Value = new int[cyAlignConfig.NbScanPoints];
