@@ -51,12 +51,10 @@ namespace WelviMex.Services.Impl
                 if (stopDeroulementAuto)
                     break;
             }
-            return;
         }
 
         public void StartPositionAutomatique(int attente, AfficheBoutonDelegate displayButton, AfficheTextToJournalDelegate afficherJournal, WaitingCallbackDelegate refreshPage, ColorTreeNodeForPositionDelegate colorTreeNode, AfficheDeplacementObtenuDelegate afficheDeplacementObtenu)
         {
-            Position positionCourante = new Position();
             stopDeroulementAuto = false;
             displayButton(false, false, false, false, true, false);
             try
@@ -94,7 +92,6 @@ namespace WelviMex.Services.Impl
 
             log.DebugFormat("StopPositionAutomatique");
             stopDeroulementAuto = true;
-            return;
         }
         public void StartPositionManuelle(Position positionCourante, AfficheBoutonDelegate displayButton, AfficheTextToJournalDelegate afficherJournal, WaitingCallbackDelegate refreshPage, AfficheDeplacementObtenuDelegate afficheDeplacementObtenu)
         {
@@ -136,7 +133,6 @@ namespace WelviMex.Services.Impl
             {                
                 log.DebugFormat("Positionnement en cours du point X : {0}, Y : {1}, Z  : {2}", positionCourante.XCoordinate, positionCourante.YCoordinate, positionCourante.ZCoordinate);              
                 displayButtonSA(false, false, false);
-                Position positionCouranteTrans = new Position();
                 positionCourante.Transform(HitSystem.Instance.CoordinateSystem);
                 colorTreeNode(positionCourante, Color.LightSteelBlue);
                 refreshPage();
