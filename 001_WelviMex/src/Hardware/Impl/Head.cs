@@ -9,7 +9,6 @@ using System.Threading;
 using System.Windows.Forms;
 using MidaTra;
 using MidaTra.Exceptions;
-using static WelviMex.Hardware.Impl.Head;
 
 namespace WelviMex.Hardware.Impl;
 
@@ -40,8 +39,7 @@ internal abstract class Head : ILaserHead
     /// </summary>
     public void RaiseStatutTeteChangeEvent()
     {
-        var changeHandler = HeadStatusChangeSystemEvent;
-        changeHandler?.Invoke(this);
+        HeadStatusChangeSystemEvent?.Invoke(this);
     }
 
     #region Constructor
@@ -692,7 +690,7 @@ internal abstract class Head : ILaserHead
                     var WaitingXfromEncoder = XFromEncoderRounded;
 
                     // Laisser la machine de service se stabiliser
-                    Thread.Sleep(TiltAndRotationVelocity);
+                    Thread.Sleep(100);
 
                     // actualisation de l'erreur de position
                     deplErreur = xTarget - XFromEncoderRounded;
@@ -756,18 +754,18 @@ internal abstract class Head : ILaserHead
 
     public void moveToMechanicalZero(bool xonly = false)
     {
-        bool xyz = hasTiltAndRotation && !xonly;
+        bool withTiltAndRotation = hasTiltAndRotation && !xonly;
         // All axes are started together before any wait, so they move in parallel. xonly limits
         // the move to the rail.
         TranslationStepper.TryGotoNowait(TranslationStepper.MiddleOfRange);
-        if (xyz)
+        if (withTiltAndRotation)
         {
             TiltStepper.TryGotoNowait(TiltStepper.MiddleOfRange);
             RotationStepper.TryGotoNowait(RotationStepper.MiddleOfRange);
         }
 
         TranslationStepper.WaitDone();
-        if (xyz)
+        if (withTiltAndRotation)
         {
             TiltStepper.WaitDone();
             RotationStepper.WaitDone();
@@ -1144,7 +1142,7 @@ internal abstract class Head : ILaserHead
         get => laserActif;
         set
         {
-            LaserActifInitial = (byte)((int)value & (int)Couleur.Both);
+            LaserActifInitial = (byte)(value & (int)Couleur.Both);
             LaserActif = value;
         }
     }
@@ -1308,14 +1306,12 @@ internal abstract class Head : ILaserHead
 
     public void ModulationOn()
     {
-        var nouveauLaser = (byte)(LaserActif | (byte)Couleur.Modulation);
-        LaserActif = nouveauLaser;
+        LaserActif = (byte)(LaserActif | (byte)Couleur.Modulation);
     }
 
     public void ModulationOff()
     {
-        var nouveauLaser = (byte)(LaserActif & ~(byte)Couleur.Modulation);
-        LaserActif = nouveauLaser;
+        LaserActif = (byte)(LaserActif & ~(byte)Couleur.Modulation);
     }
 
     #endregion

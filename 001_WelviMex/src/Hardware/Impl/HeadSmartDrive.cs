@@ -26,7 +26,7 @@ namespace WelviMex.Hardware.Impl
             // The motor is only initialised when the stepper is a StepperSmartDrive.
             if (TranslationStepper as StepperSmartDrive != null)
                 (TranslationStepper as StepperSmartDrive).Init(
-                    GlobalConfiguration.Instance.RailVelocity, 40, xCurIdle, xCurRun, (short)xCurMax, (short)xCurAcc);
+                    GlobalConfiguration.Instance.RailVelocity, HomeSwitchOffset, xCurIdle, xCurRun, (short)xCurMax, (short)xCurAcc);
         }
 
         public override bool IsMobile
@@ -39,7 +39,7 @@ namespace WelviMex.Hardware.Impl
             TranslationStepper.WaitDone(null);
             // Converts the midpoint from steps to encoder counts, so that the origin becomes
             // mid-rail.
-            int cd = (int)(((double)TranslationStepper.MiddleOfRange * EchCodeur) / TranslationScale);
+            int cd = (int)((TranslationStepper.MiddleOfRange * EchCodeur) / TranslationScale);
             // This assumes the stepper is at step 0 once WaitDone returns, unlike HeadZalvariaDrive,
             // which corrects with the current position.
             CodeurOffsetOrigine = TranslationStepper.ReadEncoder() + cd;

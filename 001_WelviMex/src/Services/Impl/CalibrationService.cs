@@ -335,7 +335,7 @@ namespace WelviMex.Services.Impl
             var scanProgress = new ScanProgress(progress);
             if (ncyc == 0)
             {
-                scanProgress.OnProgressEX(Environment.NewLine + laserHead.TypeTete + " " + ((couleur & 4) != 0 ? Messages.CouleurLaser_Rou : Messages.CouleurLaser_Ver) + Environment.NewLine);
+                scanProgress.OnProgressEX(Environment.NewLine + laserHead.TypeTete + " " + ((couleur & CouleurLaser.ROUGE) != 0 ? Messages.CouleurLaser_Rou : Messages.CouleurLaser_Ver) + Environment.NewLine);
             }
             scanProgress.OnProgressEX(string.Format("Iteration {0} - ", ncyc + 1 ));
             var isXM = laserHead is HeadXM;
@@ -532,7 +532,6 @@ namespace WelviMex.Services.Impl
                 // width into NbScanPoints integer steps. pas is 0 if NbScanPoints exceeds the
                 // width.
                 var halfScan = (int)(laserHead.TranslationScale * HALF_SCAN_LNG);
-                var blash = BLASH_LNG;
                 // aller chercher la cellule
                 var pas = 2 * halfScan / cyAlignConfig.NbScanPoints;
                 if (laserHead is HeadXM)
@@ -543,14 +542,14 @@ namespace WelviMex.Services.Impl
                 {
                     // Non-XM heads overshoot by BLASH_LNG units, pause, then come back, so every
                     // sample is taken moving forward and rail backlash is taken up first.
-                    XSteps(rail as ISDRVTrajectory, -halfScan - (int)(laserHead.TranslationScale * blash));
+                    XSteps(rail as ISDRVTrajectory, -halfScan - (int)(laserHead.TranslationScale * BLASH_LNG));
                     Thread.Sleep(BLASH_PAUSE);
-                    XSteps(rail as ISDRVTrajectory, (int)(laserHead.TranslationScale * blash));
+                    XSteps(rail as ISDRVTrajectory, (int)(laserHead.TranslationScale * BLASH_LNG));
                 }
                 var Position = new int[cyAlignConfig.NbScanPoints];
                 var Value = new int[cyAlignConfig.NbScanPoints];
                 int maxrange;
-                int noCellsNo = 0;
+                int failedReads = 0;
                 int firstValue = 0;
                 for (maxrange = 0;
                     maxrange < cyAlignConfig.NbScanPoints;
@@ -562,7 +561,7 @@ namespace WelviMex.Services.Impl
                         // Unreadable samples are retried without moving; more than
                         // MAX_CALIB_ITERATION consecutive failures aborts the calibration. The
                         // counter resets on every good sample.
-                        if (++noCellsNo > MAX_CALIB_ITERATION)
+                        if (++failedReads > MAX_CALIB_ITERATION)
                         {
                             throw new HardwareException(Messages.Exception_CelFanNonDet);
                         }
@@ -584,7 +583,7 @@ namespace WelviMex.Services.Impl
                                 break;
                             }
                         }
-                        noCellsNo = 0;
+                        failedReads = 0;
                         Value[maxrange] = aldetia.GetCellFiltered();
                         Position[maxrange] = laserHead.XFromEncoderRounded;
                         maxrange++;
@@ -717,8 +716,8 @@ namespace WelviMex.Services.Impl
                 var list = new List<Calibration>();
                 // Index 0 holds the colour-4 calibration and index 1 the colour-2 one; in
                 // AlignCellulesFantomeInternal bit 4 is the red laser.
-                list.Add(h.GetCalibration(4));
-                list.Add(h.GetCalibration(2));
+                list.Add(h.GetCalibration(CouleurLaser.ROUGE));
+                list.Add(h.GetCalibration(CouleurLaser.VERT));
                 res.Add(h, list);
             }
             return res;
@@ -728,11 +727,11 @@ namespace WelviMex.Services.Impl
         {
             // Probes the device at address 0x10; only DeviceOfflineException is turned into false,
             // any other error propagates.
-            var rail2 = MidatraModules.Instance.CreateDevice("Generic", string.Empty, 0x10);
+            var phantomDevice = MidatraModules.Instance.CreateDevice("Generic", string.Empty, 0x10);
             var ret = true;
             try
             {
-                rail2.PingEx(0);
+                phantomDevice.PingEx(0);
             }
             catch (DeviceOfflineException e)
             {

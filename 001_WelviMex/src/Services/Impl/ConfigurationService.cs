@@ -213,7 +213,7 @@ namespace WelviMex.Services.Impl
 
             try
             {
-                IList<string[]> FieldsList = new List<string[]>();
+                IList<string[]> configLines = new List<string[]>();
                 using (StreamReader reader = new StreamReader(fileName))
                 {
                     string readLine;
@@ -227,12 +227,12 @@ namespace WelviMex.Services.Impl
                         // are kept. Blank lines become one empty field, so the Length == 0 check
                         // never skips anything itself.
                         if (first.Length > 0 && first[0] != '#')
-                            FieldsList.Add(fields);
+                            configLines.Add(fields);
                     }
                 }
-                if (FieldsList.Count > 0)
+                if (configLines.Count > 0)
                 {
-                    foreach (var item in FieldsList)
+                    foreach (var item in configLines)
                     {
                         Configuration_valeurs_config(item);
                     }
@@ -298,11 +298,11 @@ namespace WelviMex.Services.Impl
             // must appear before head 1's lines for them to be skipped.
             if (_paramVersion <= 1.0 && idTeteOuSystem == 1)
                 return;
-            int num = Convert.ToInt32(champ[1], NumberFormatInfo.InvariantInfo);
+            int paramId = Convert.ToInt32(champ[1], NumberFormatInfo.InvariantInfo);
             switch (idTeteOuSystem)
             {
                 case 0:
-                    switch (num)
+                    switch (paramId)
                     {
                         case 0:
                             _paramVersion = Convert.ToDouble(champ[3], CultureInfo.InvariantCulture);
@@ -353,9 +353,9 @@ namespace WelviMex.Services.Impl
                                     Password = champ[9],
                                     DateFormat = champ[11]
                                 };
-                                var coordSysStr2 = champ[10].Trim();
-                                if (Position.ValidateAsACoordinateSystem(coordSysStr2)){
-                                    tpsSourceDefinition.Referentiel = coordSysStr2;
+                                var sourceCoordSysStr = champ[10].Trim();
+                                if (Position.ValidateAsACoordinateSystem(sourceCoordSysStr)){
+                                    tpsSourceDefinition.Referentiel = sourceCoordSysStr;
                                 }
                                 else {
                                     if (_paramVersion >= 2.1)
@@ -377,7 +377,7 @@ namespace WelviMex.Services.Impl
                             }
                             else
                             {
-                                log.WarnFormat("La ligne du fichier de configuration n'a pas le bon nombre de FieldsList : {0}", string.Join(";", champ));
+                                log.WarnFormat("La ligne du fichier de configuration n'a pas le bon nombre de champs : {0}", string.Join(";", champ));
                             }
                             break;
                         case 21:
@@ -385,7 +385,7 @@ namespace WelviMex.Services.Impl
                             break;
                         case 30:
                         case 32:
-                            _hitSystem.Configure(num, champ[3]);
+                            _hitSystem.Configure(paramId, champ[3]);
                             break;
 
                         case 50:
@@ -393,38 +393,32 @@ namespace WelviMex.Services.Impl
                             // 0;0 line set a version below 2.1.
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 50 : Custom Coordinate System is deprecated");
-                            AxeEnum axe = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
-                            CustomX = axe;         
+                            CustomX = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
                             break;
                         case 51:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 51 : Custom Coordinate System is deprecated");
-                            bool inverse = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
-                            CustomXInverse = inverse;
+                            CustomXInverse = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
                             break;
                         case 52:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 52 : Custom Coordinate System is deprecated");
-                            var axe1 = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
-                            CustomY = axe1;
+                            CustomY = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
                             break;
                         case 53:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 53 : Custom Coordinate System is deprecated");
-                            var inverse1 = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
-                            CustomYInverse = inverse1;
+                            CustomYInverse = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
                             break;
                         case 54:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 54 : Custom Coordinate System is deprecated");
-                            var axe2 = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
-                            CustomZ = axe2;
+                            CustomZ = (AxeEnum)Enum.Parse(typeof(AxeEnum), champ[3], true);
                             break;
                         case 55:
                             if (_paramVersion >= 2.1)
                                 throw new Exception("Line 55 : Custom Coordinate System is deprecated");
-                            var inverse2 = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
-                            CustomZInverse = inverse2;
+                            CustomZInverse = Convert.ToBoolean(champ[3], CultureInfo.InvariantCulture.NumberFormat);
                             break;
                    }
                    break;
@@ -432,7 +426,7 @@ namespace WelviMex.Services.Impl
                     // Head ids outside 1 to 11 are silently ignored, negative ids included.
                     if (idTeteOuSystem < 1 || idTeteOuSystem > 11)
                         break;
-                    switch (num)
+                    switch (paramId)
                     {
                         case 0:
                             {
@@ -447,12 +441,12 @@ namespace WelviMex.Services.Impl
                                 break;
                             }
                         default:
-                            // A head's parameter lines must come after its type line (num 0).
+                            // A head's parameter lines must come after its type line (paramId 0).
                             // Otherwise reading stops with an error.
                             if (!_hitSystem.TetesMap.ContainsKey(idTeteOuSystem))
                                 throw new Exception(string.Format(Messages.Exception_TetNonDef, idTeteOuSystem));
                             var laserHeadConf = _hitSystem.TetesMap[idTeteOuSystem];
-                            laserHeadConf.Configure(num, champ[3]);
+                            laserHeadConf.Configure(paramId, champ[3]);
                             break;
                     }
                    break;

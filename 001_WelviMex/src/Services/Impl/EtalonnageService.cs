@@ -133,11 +133,10 @@ namespace WelviMex.Services.Impl
             laserHead.TiltToCalibration();
             laserHead.RotToCalibration();
             laserHead.moveToMechanicalZero(false);
-            Boolean result = true;
 
             linearizationDevice.WaitDone(null);
             laserHead.Translation.WaitDone();
-            return result;
+            return true;
         }
 
         /// <summary>
@@ -358,7 +357,7 @@ namespace WelviMex.Services.Impl
 
                 if (laserHead.LaserActif == 0)
                 {
-                    laserHead.LaserActif = laserHead.OnlyOneDiode == 2 ? (Byte)2 : (Byte)4;
+                    laserHead.LaserActif = laserHead.OnlyOneDiode == 2 ? CouleurLaser.VERT : CouleurLaser.ROUGE;
                 }
             }
 

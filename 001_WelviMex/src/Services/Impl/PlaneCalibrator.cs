@@ -197,7 +197,7 @@ public class PlaneCalibrator : IPlaneCalibrator
     private void runTiltScan(int[] res)
     {
         int cnt = 1;
-        bool[] fd2 = new bool[3];
+        bool[] wasValid = new bool[3];
         int hop = 1;
         // Tilt step for one scan hop, scaled by focus distance. For example, 6 / 3000 * TiltScale
         // 50000 = 100 steps.
@@ -227,16 +227,16 @@ public class PlaneCalibrator : IPlaneCalibrator
 
             for (int i = 0; i < 3; i++)
             {
-                fd2[i] = smartSens.valid(i);
+                wasValid[i] = smartSens.valid(i);
             }
 
             for (int i = 0; i < 3; i++)
             {
                 if (!found[i])
                 {
-                    // fd2 was copied from valid(i) just above, so this only fires if validity
+                    // wasValid was copied from valid(i) just above, so this only fires if validity
                     // changes between the copy and this check.
-                    if (fd2[i] && !smartSens.valid(i))
+                    if (wasValid[i] && !smartSens.valid(i))
                     {
                         // Returns to the tilt read at the top of this pass and reacquires before
                         // the cell is tested again.
@@ -315,37 +315,37 @@ public class PlaneCalibrator : IPlaneCalibrator
         // Proportional gain in tilt steps per sensor unit, reduced for longer focus distances. For
         // example, 18 * 1000 / 3000 = 6.
         double k = TiltCentGain * 1000 / distFocus;
-        int    l;
+        int    correction;
 
-        l = (int)(smartSens.metric(ncell) * k);
+        correction = (int)(smartSens.metric(ncell) * k);
 
-        int lold = l;
+        int step = correction;
 
         progressUpdate($"({chan[ncell]})..");
 
 
-        while (smartSens.valid(ncell) && lold != 0 && l != 0)
+        while (smartSens.valid(ncell) && step != 0 && correction != 0)
         {
             progressUpdate();
-            l = (int)(smartSens.metric(ncell) * k);
+            correction = (int)(smartSens.metric(ncell) * k);
             // A sign change means the step overshot the centre. The step is halved and reversed,
             // and centring stops once the previous step is below 2.
-            if (Math.Sign(l) * Math.Sign(lold) < 0)
+            if (Math.Sign(correction) * Math.Sign(step) < 0)
             {
                 // Saturation
-                if (Math.Abs(lold) < 2)
+                if (Math.Abs(step) < 2)
                     break;
-                lold = -lold / 2;
+                step = -step / 2;
             }
 
             // The step never grows. It is kept at the smaller magnitude of the new reading or the
             // previous step.
-            if (Math.Abs(l) < Math.Abs(lold))
-                lold = l;
+            if (Math.Abs(correction) < Math.Abs(step))
+                step = correction;
 
             // The tilt direction depends on how the head is mounted. A refused move aborts with an
             // exception.
-            if (!tiltMotor.GoToRelative(head.InvertedTilt ? lold : -lold))
+            if (!tiltMotor.GoToRelative(head.InvertedTilt ? step : -step))
                 throw new HardwareException(Messages.Exception_TiltOrRotImpossible);
 
             smartSens.Acquire();
@@ -400,7 +400,7 @@ public class PlaneCalibrator : IPlaneCalibrator
         tiltMotor.ReadDevice();
         smartSens.Setup();
 
-        progressUpdate(Environment.NewLine + head.TypeTete + " " + ((color & 4) != 0 ? Messages.CouleurLaser_Rou : Messages.CouleurLaser_Ver) + Environment.NewLine);
+        progressUpdate(Environment.NewLine + head.TypeTete + " " + ((color & CouleurLaser.ROUGE) != 0 ? Messages.CouleurLaser_Rou : Messages.CouleurLaser_Ver) + Environment.NewLine);
 
         // Repeats after the user has moved the laser box, because intermediateCalibration returns
         // false in that case.
@@ -427,7 +427,6 @@ public class PlaneCalibrator : IPlaneCalibrator
                 // Check uses the longer averaged acquisition for precise residues.
                 smartSens.Acquire(ACQUISITIONSAMPLES, ACQUISITIONAVERAGED);
                 iniCenterOnCellUsingTranslation(smartSens.metric(i));
-                bool tmp;
                 do
                 {
                     if (progressUpdate(Xshift))
@@ -435,7 +434,7 @@ public class PlaneCalibrator : IPlaneCalibrator
 
                     smartSens.Acquire(ACQUISITIONSAMPLES, ACQUISITIONAVERAGED);
                 }
-                while (!CenterOnCellUsingTranslation(smartSens.metric(i), out tmp));
+                while (!CenterOnCellUsingTranslation(smartSens.metric(i), out _));
 
 
 
@@ -652,10 +651,9 @@ public class PlaneCalibrator : IPlaneCalibrator
                 case 3:
                     if (!DetectingOnAllCells())
                         throw new HardwareException(Messages.Exception_CelFanNonDet);
-                    bool tmp;
                     // Once the translation converges, the loop goes back to angle correction so
                     // residual angle errors are corrected again.
-                    if (CenterOnCellUsingTranslation((d4 + d3) / 2, out tmp))
+                    if (CenterOnCellUsingTranslation((d4 + d3) / 2, out _))
                         cnt = 0;
 
                     break;
@@ -673,8 +671,8 @@ public class PlaneCalibrator : IPlaneCalibrator
         progressUpdate(Environment.NewLine + $"Final calibration {result.X,5} {result.Tilt,5} {result.Rotation,5}");
         printDistances();
 
-        // Pause before returning; it reuses RotShift (500) as milliseconds.
-        Thread.Sleep(RotShift);
+        // Pause before returning.
+        Thread.Sleep(500);
 
         return result;
     }
@@ -722,10 +720,8 @@ public class PlaneCalibrator : IPlaneCalibrator
 
         cpContext.Fil = s;
 
-        bool result = progress(ref cpContext);
-
         // The callback returning true means the user cancelled.
-        if (result) throw new InterruptedException();
+        if (progress(ref cpContext)) throw new InterruptedException();
     }
 
     private bool progressUpdate(int n)
