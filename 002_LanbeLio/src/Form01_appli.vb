@@ -201,11 +201,11 @@ Public Class Form01_appli
                     ' two values match the red (4) and green (2) images used for the colour items
                     ' in addColorItems.
                     Select Case laserHead.LaserActif And 6
-                        Case 0
+                        Case CouleurLaser.ETEINT
                             Smi.Image = My.Resources.AcceptBlack
-                        Case 4
+                        Case CouleurLaser.ROUGE
                             Smi.Image = My.Resources.AcceptRed
-                        Case 2
+                        Case CouleurLaser.VERT
                             Smi.Image = My.Resources.accepter_icone_3895_32
                         Case 6
                             Smi.Image = My.Resources.AcceptRedGreen
@@ -824,11 +824,11 @@ Public Class Form01_appli
             formatSideDropDownItem(cskut, objectTag, Nothing)
 
             Select Case kvp.Value
-                Case 0
+                Case CouleurLaser.ETEINT
                     cskut.Image = My.Resources.LaserOff
-                Case 4
+                Case CouleurLaser.ROUGE
                     cskut.Image = My.Resources.LaserRed
-                Case 2
+                Case CouleurLaser.VERT
                     cskut.Image = My.Resources.LaserGreen
             End Select
 

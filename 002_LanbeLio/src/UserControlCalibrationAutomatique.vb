@@ -39,8 +39,8 @@ Public Class UserControlCalibrationAutomatique
 
         ' Code 4 fills the red boxes and code 2 the green ones; FillNouvelleCalibration uses the
         ' same codes.
-        Dim calibrationR As Calibration = _laserHead.GetCalibration(4)
-        Dim calibrationV As Calibration = _laserHead.GetCalibration(2)
+        Dim calibrationR As Calibration = _laserHead.GetCalibration(CouleurLaser.ROUGE)
+        Dim calibrationV As Calibration = _laserHead.GetCalibration(CouleurLaser.VERT)
 
         TB_Translation_Rouge.Text = calibrationR.X.ToString
         TB_Tilt_Rouge.Text = calibrationR.Tilt.ToString
@@ -67,7 +67,7 @@ Public Class UserControlCalibrationAutomatique
         ' The comparison uses the head passed in, not the one held by this control.
         _calibration = laserHead.GetCalibration(couleur)
         ' Any code other than 4 is shown in the green boxes.
-        If couleur = 4 Then
+        If couleur = CouleurLaser.ROUGE Then
             TB_New_Translation_Rouge.Text = calibrationNouvelle.X.ToString
             TB_New_Tilt_Rouge.Text = calibrationNouvelle.Tilt.ToString
             TB_New_Rotation_Rouge.Text = calibrationNouvelle.Rotation.ToString

@@ -136,8 +136,8 @@ Public Class UserControlCalibrationAutomatiqueContainer
             For Each uclc As UserControlCalibrationAutomatique In userControlCalibrationAutomatiques
                 Dim head As ILaserHead = uclc.LaserHead
                 'Récupération de la calibration courante
-                _calibrationRouges(head) = head.GetCalibration(4)
-                _calibrationVertes(head) = head.GetCalibration(2)
+                _calibrationRouges(head) = head.GetCalibration(CouleurLaser.ROUGE)
+                _calibrationVertes(head) = head.GetCalibration(CouleurLaser.VERT)
 
                 'on récupère la couleur a traiter 
                 Dim couleurs As IList(Of Byte) = GetSelectedColors(uclc)
@@ -146,10 +146,10 @@ Public Class UserControlCalibrationAutomatiqueContainer
                     Try
                         ' GetSelectedColors only yields 4 or 2, so anything other than 4 is shown
                         ' as green.
-                        GB_Tete.Text = String.Format("{0} - {1}", uclc.LaserHead().TypeTete(), IIf(couleur = 4, My.Resources.Messages.CouleurRouge, My.Resources.Messages.CouleurVert))
+                        GB_Tete.Text = String.Format("{0} - {1}", uclc.LaserHead().TypeTete(), IIf(couleur = CouleurLaser.ROUGE, My.Resources.Messages.CouleurRouge, My.Resources.Messages.CouleurVert))
                         Dim config As IList(Of PhantomConfig) = Configuration.PhantomCommonConfig.GetHeadConfiguration(uclc.LaserHead().RailAdr)
                         Dim calibration As Calibration = CalibrationService.AlignCellulesFantome(head, config, couleur, scanProgressDelegate, False)
-                        If (couleur = 4) Then
+                        If (couleur = CouleurLaser.ROUGE) Then
                             _calibrationRouges(head) = calibration
                         Else
                             _calibrationVertes(head) = calibration
@@ -231,10 +231,10 @@ Public Class UserControlCalibrationAutomatiqueContainer
                 If (_calibrationRouges.ContainsKey(head)) Then
                     ' The head now holds the stored result, which is what Check_Modifications
                     ' compares against.
-                    head.SetCalibration(4, _calibrationRouges(head))
+                    head.SetCalibration(CouleurLaser.ROUGE, _calibrationRouges(head))
                 End If
                 If (_calibrationVertes.ContainsKey(head)) Then
-                    head.SetCalibration(2, _calibrationVertes(head))
+                    head.SetCalibration(CouleurLaser.VERT, _calibrationVertes(head))
                 End If
             Next
 
@@ -440,13 +440,13 @@ Public Class UserControlCalibrationAutomatiqueContainer
         For Each tete As ILaserHead In HitSystem.Instance.TetesMap.Values
             If tete.PresenceTete Then
                 If _calibrationRouges.ContainsKey(tete) Then
-                    Dim calibRouge = tete.GetCalibration(4)
+                    Dim calibRouge = tete.GetCalibration(CouleurLaser.ROUGE)
                     Dim calibNouvelleRouge = _calibrationRouges(tete)
                     Check_Modifications = Not calibRouge.Equals(calibNouvelleRouge)
                     If Check_Modifications Then Exit For
                 End If
                 If _calibrationVertes.ContainsKey(tete) Then
-                    Dim calibVert = tete.GetCalibration(2)
+                    Dim calibVert = tete.GetCalibration(CouleurLaser.VERT)
                     Dim calibNouvelleVerte = _calibrationVertes(tete)
                     Check_Modifications = Not calibVert.Equals(calibNouvelleVerte)
                     If Check_Modifications Then Exit For
@@ -483,10 +483,10 @@ Public Class UserControlCalibrationAutomatiqueContainer
         Dim couleurs As IList(Of Byte) = New List(Of Byte)
 
         If (calibrationAutomatique.IsRedChecked()) Then
-            couleurs.Add(4)
+            couleurs.Add(CouleurLaser.ROUGE)
         End If
         If (calibrationAutomatique.IsGreenChecked()) Then
-            couleurs.Add(2)
+            couleurs.Add(CouleurLaser.VERT)
         End If
         Return couleurs
         '#End Region

@@ -99,9 +99,9 @@ Public Class UserControlCalibrationManuelleContainer
             Else
                 ' LaserActif 4 shows the red image and 2 the green one, and any other value keeps
                 ' the default.
-                If laserHead.LaserActif.Equals(CByte(4)) Then
+                If laserHead.LaserActif.Equals(CouleurLaser.ROUGE) Then
                     userCtrl.ImageLaser.BackgroundImage = My.Resources.LaserRed
-                ElseIf laserHead.LaserActif.Equals(CByte(2)) Then
+                ElseIf laserHead.LaserActif.Equals(CouleurLaser.VERT) Then
                     userCtrl.ImageLaser.BackgroundImage = My.Resources.LaserGreen
                 End If
             End If

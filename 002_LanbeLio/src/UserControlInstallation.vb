@@ -1,4 +1,5 @@
 Imports log4net
+Imports WelviMex
 Imports WelviMex.Hardware
 
 Public Class UserControlInstallation
@@ -21,11 +22,11 @@ Public Class UserControlInstallation
     End Property
 
     Private Sub RB_Rouge_CheckedChanged(sender As Object, e As EventArgs) Handles RB_Rouge.CheckedChanged
-        If RB_Rouge.Checked Then LaserHeadSelect.LaserActif = 4
+        If RB_Rouge.Checked Then LaserHeadSelect.LaserActif = CouleurLaser.ROUGE
     End Sub
 
     Private Sub RB_Vert_CheckedChanged(sender As Object, e As EventArgs) Handles RB_Vert.CheckedChanged
-        If RB_Vert.Checked Then LaserHeadSelect.LaserActif = 2
+        If RB_Vert.Checked Then LaserHeadSelect.LaserActif = CouleurLaser.VERT
     End Sub
 
     Private Sub RB_RougeVert_CheckedChanged(sender As Object, e As EventArgs) Handles RB_RougeVert.CheckedChanged
@@ -33,7 +34,7 @@ Public Class UserControlInstallation
     End Sub
 
     Private Sub RB_Eteint_CheckedChanged(sender As Object, e As EventArgs) Handles RB_Eteint.CheckedChanged
-        If RB_Eteint.Checked Then LaserHeadSelect.LaserActif = 0
+        If RB_Eteint.Checked Then LaserHeadSelect.LaserActif = CouleurLaser.ETEINT
     End Sub
 
     ''' <summary>
@@ -42,9 +43,9 @@ Public Class UserControlInstallation
     ''' head.
     ''' </summary>
     Public Sub InitRadioButtons()
-        If (LaserHeadSelect.LaserActif = 4) Then
+        If (LaserHeadSelect.LaserActif = CouleurLaser.ROUGE) Then
             RB_Rouge.Checked = True
-        ElseIf (LaserHeadSelect.LaserActif = 2) Then
+        ElseIf (LaserHeadSelect.LaserActif = CouleurLaser.VERT) Then
             RB_Vert.Checked = True
         ElseIf (LaserHeadSelect.LaserActif = 6) Then
             RB_RougeVert.Checked = True
