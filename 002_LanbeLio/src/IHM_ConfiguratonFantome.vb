@@ -25,8 +25,8 @@ Public Class IHM_ConfiguratonFantome
         For numCell As Integer = 0 To Configuration.PhantomCommonConfig.CellOrientation.Count - 1
             ' Each cell uses a pair of columns, the 1-based number and then its flag. Index 5
             ' lands in row 1, columns 2 and 3.
-            Dim rowIndex As Integer = CInt(numCell \ 4)
-            Dim colIndex As Integer = CInt((numCell Mod 4) * 2)
+            Dim rowIndex As Integer = numCell \ 4
+            Dim colIndex As Integer = (numCell Mod 4) * 2
             Dim numCellString = (numCell + 1).ToString
             DGV_Cellules.Rows(rowIndex).Cells(colIndex).Value = numCellString
             DGV_Cellules.Rows(rowIndex).Cells(colIndex + 1).Value = Configuration.PhantomCommonConfig.CellOrientation(numCell)
@@ -42,8 +42,8 @@ Public Class IHM_ConfiguratonFantome
 
     Private Sub UpdateCellOrientations()
         For numCell As Integer = 0 To Configuration.PhantomCommonConfig.CellOrientation.Count - 1
-            Dim rowIndex As Integer = CInt(numCell \ 4)
-            Dim colIndex As Integer = CInt((numCell Mod 4) * 2)
+            Dim rowIndex As Integer = numCell \ 4
+            Dim colIndex As Integer = (numCell Mod 4) * 2
             ' This must use the same row and column mapping as FillCellOrientations, or flags go
             ' back to the wrong cells.
             Configuration.PhantomCommonConfig.CellOrientation(numCell) = DGV_Cellules.Rows(rowIndex).Cells(colIndex + 1).Value
@@ -96,7 +96,7 @@ Public Class IHM_ConfiguratonFantome
                 For colIndex As Integer = 0 To nbCols - 1
                     ' Bands follow pairs of grid rows, not heads. Rows 0 and 1 use the column
                     ' color, rows 2 and 3 the darker one, and so on.
-                    Dim colorIndex As Integer = CInt((rowIndex \ 2) Mod 2)
+                    Dim colorIndex As Integer = (rowIndex \ 2) Mod 2
                     DGV_Tetes.Rows(rowIndex).Cells(colIndex).Style.BackColor = colorBuffer(colorIndex, colIndex)
                 Next
                 'La partie Tete des lignes suiavnte est vide, c'est juste une facon de compter le nombre de lignes de cette tete

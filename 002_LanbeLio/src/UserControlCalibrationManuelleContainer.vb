@@ -147,7 +147,7 @@ Public Class UserControlCalibrationManuelleContainer
                     calibr.X = CInt(ctrl.PosActuelTranslation.Text)
                     calibr.Tilt = CInt(ctrl.PosActuelTilt.Text)
                     calibr.Rotation = CInt(ctrl.PosActuelRotation.Text)
-                    head.SetCalibration(CInt(ctrl.laserActif), calibr)
+                    head.SetCalibration(ctrl.laserActif, calibr)
                 End If
             Next
 
