@@ -11,7 +11,7 @@ Imports System.IO
 
 Public Class Form01_appli
 
-    Private Const WithMax As Integer = 800
+    Private Const WidthMax As Integer = 800
     Private Const HeightMax As Integer = 500
 
     Private controleQualite As IControleQualiteService = ServiceFactory.Instance.CreateControleQualiteService()
@@ -449,8 +449,6 @@ Public Class Form01_appli
     End Sub
 
     Private Sub AfficheEcranInstallationTetes(sender As Object, e As EventArgs) Handles InstallationToolStripMenuItem.Click
-        Dim Item As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
-
         PanelBase.Controls.Clear()
         DesactiveMenu(False)
 
@@ -465,8 +463,6 @@ Public Class Form01_appli
     End Sub
 
     Private Sub AfficheEcranMonitoringTetes(sender As Object, e As EventArgs) Handles MonitoringToolStripMenuItem.Click
-        Dim Item As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
-
         PanelBase.Controls.Clear()
 
         Dim uc As New UserControlMonitoringContainer(HitSystem.Instance.TetesOnline)
@@ -567,22 +563,22 @@ Public Class Form01_appli
     Private Sub InitialiseAccueilImage()
         PanelBase.Controls.Clear()
 
-        Dim Image_ As Image = My.Resources.logo
+        Dim logo As Image = My.Resources.logo
 
-        If Image_ IsNot Nothing Then
+        If logo IsNot Nothing Then
             Dim pa As Panel = New Panel()
             panelImageAccueil = pa
 
             pa.AutoSize = False
             pa.BorderStyle = BorderStyle.None
-            pa.BackgroundImage = Image_
+            pa.BackgroundImage = logo
             pa.BackgroundImageLayout = ImageLayout.Zoom
-            Dim tempwith As Integer = ScaleValue(WithMax)
+            Dim scaledWidth As Integer = ScaleValue(WidthMax)
             ' Example at 96 DPI: 800 \ 3 + 1 = 267 pixels wide.
-            pa.Width = tempwith \ 3 + 1 ' + 1 image plus petite d'un pixeleventuellement
+            pa.Width = scaledWidth \ 3 + 1 ' + 1 image plus petite d'un pixeleventuellement
             ' Height keeps the logo's aspect ratio with integer division. Example: a 400x200 image
             ' at width 267 gives 267 * 200 \ 400 + 1 = 134.
-            pa.Height = (pa.Width * Image_.Height \ Image_.Width) + 1
+            pa.Height = (pa.Width * logo.Height \ logo.Width) + 1
 
 
             ' Centred in PanelBase. The offsets go negative if the panel is smaller than the logo.
@@ -780,39 +776,39 @@ Public Class Form01_appli
     End Sub
 
     Private Sub addColorItems(item As ToolStripMenuItem, objectTag As Object)
-        Dim cskut As ToolStripMenuItem = New ToolStripMenuItem()
-        Dim bok As Boolean
-        Dim nb As Integer = 0
+        Dim colorItem As ToolStripMenuItem
+        Dim anyHeadAllows As Boolean
+        Dim colorPosition As Integer = 0
 
         For Each kvp As KeyValuePair(Of String, Byte) In CouleurLaser.ColorValues
-            nb = nb + 1
+            colorPosition = colorPosition + 1
 
             ' on teste la présence d'au moins un laser.
             If kvp.Value <> 0 Then
                 If TypeOf objectTag Is ILaserHead Then
-                    Dim logic As ILaserHead = DirectCast(objectTag, ILaserHead)
+                    Dim head As ILaserHead = DirectCast(objectTag, ILaserHead)
                     ' OnlyOneDiode 0 means the head has no restriction. Otherwise it is a 1-based
                     ' position in the enumeration order of CouleurLaser.ColorValues, compared with
-                    ' nb. Example: OnlyOneDiode = 2 keeps only the second entry, plus any entry
+                    ' colorPosition. Example: OnlyOneDiode = 2 keeps only the second entry, plus any entry
                     ' whose value is 0. Reordering ColorValues changes which colour matches.
-                    If logic.OnlyOneDiode <> 0 AndAlso nb <> logic.OnlyOneDiode Then
+                    If head.OnlyOneDiode <> 0 AndAlso colorPosition <> head.OnlyOneDiode Then
                         Continue For
                     End If
 
                 ElseIf TypeOf objectTag Is ICollection(Of ILaserHead) Then
                     ' si parmi la liste, au moins une tete a masque different de la couleur considérée --> aficcher
-                    bok = False
+                    anyHeadAllows = False
                     ' On a collection, a colour is kept if at least one head is unrestricted or
-                    ' restricted to this position. With an empty collection bok stays False, so
+                    ' restricted to this position. With an empty collection anyHeadAllows stays False, so
                     ' only value-0 entries appear.
-                    For Each logic As ILaserHead In DirectCast(objectTag, ICollection(Of ILaserHead))
-                        If logic.OnlyOneDiode = 0 Then
-                            bok = True
-                        ElseIf logic.OnlyOneDiode = nb Then
-                            bok = True
+                    For Each head As ILaserHead In DirectCast(objectTag, ICollection(Of ILaserHead))
+                        If head.OnlyOneDiode = 0 Then
+                            anyHeadAllows = True
+                        ElseIf head.OnlyOneDiode = colorPosition Then
+                            anyHeadAllows = True
                         End If
                     Next
-                    If Not bok Then
+                    If Not anyHeadAllows Then
                         Continue For
                     End If
                 End If
@@ -820,23 +816,23 @@ Public Class Form01_appli
 
             ' The drop-down of a menu item creates a ToolStripMenuItem for Add(text), which is
             ' what this assignment relies on.
-            cskut = item.DropDownItems.Add(kvp.Key)
-            formatSideDropDownItem(cskut, objectTag, Nothing)
+            colorItem = item.DropDownItems.Add(kvp.Key)
+            formatSideDropDownItem(colorItem, objectTag, Nothing)
 
             Select Case kvp.Value
                 Case CouleurLaser.ETEINT
-                    cskut.Image = My.Resources.LaserOff
+                    colorItem.Image = My.Resources.LaserOff
                 Case CouleurLaser.ROUGE
-                    cskut.Image = My.Resources.LaserRed
+                    colorItem.Image = My.Resources.LaserRed
                 Case CouleurLaser.VERT
-                    cskut.Image = My.Resources.LaserGreen
+                    colorItem.Image = My.Resources.LaserGreen
             End Select
 
-            AddHandler cskut.Click, AddressOf ColorSubMenu_Click
+            AddHandler colorItem.Click, AddressOf ColorSubMenu_Click
 
             ' ColorSubMenu_Click reads this Tag to choose between a single head and all online
             ' heads.
-            cskut.Tag = objectTag
+            colorItem.Tag = objectTag
 
         Next
     End Sub
@@ -926,12 +922,12 @@ Public Class Form01_appli
     ''' A snapshot of the heads at load time. Heads added to TetesMap later get no side menu item.
     ''' </summary>
     Private Function getTeteList() As List(Of ILaserHead)
-        Dim test As New List(Of ILaserHead)
+        Dim tetes As New List(Of ILaserHead)
 
-        For Each key As ILaserHead In HitSystem.Instance.TetesMap.Values
-            test.Add(key)
+        For Each tete As ILaserHead In HitSystem.Instance.TetesMap.Values
+            tetes.Add(tete)
         Next
-        Return test
+        Return tetes
     End Function
 
     Private Sub OpenReportDialog_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles OpenQAReportDialog.FileOk
