@@ -63,9 +63,9 @@ Public Class UserControlCalibrationAutomatique
 
     End Sub
     Public Sub FillNouvelleCalibration(laserHead As Hardware.ILaserHead, calibrationNouvelle As Calibration, couleur As Integer)
-        Dim _calibration As Calibration
+        Dim calibrationCourante As Calibration
         ' The comparison uses the head passed in, not the one held by this control.
-        _calibration = laserHead.GetCalibration(couleur)
+        calibrationCourante = laserHead.GetCalibration(couleur)
         ' Any code other than 4 is shown in the green boxes.
         If couleur = CouleurLaser.ROUGE Then
             TB_New_Translation_Rouge.Text = calibrationNouvelle.X.ToString
@@ -73,20 +73,20 @@ Public Class UserControlCalibrationAutomatique
             TB_New_Rotation_Rouge.Text = calibrationNouvelle.Rotation.ToString
             ' Every branch sets a colour, so a value that matches again loses the red left by an
             ' earlier fill.
-            If _calibration.X <> calibrationNouvelle.X Then
+            If calibrationCourante.X <> calibrationNouvelle.X Then
                 TB_New_Translation_Rouge.ForeColor = Color.Red
             Else
                 TB_New_Translation_Rouge.ForeColor = Color.Black
             End If
 
 
-            If _calibration.Tilt <> calibrationNouvelle.Tilt Then
+            If calibrationCourante.Tilt <> calibrationNouvelle.Tilt Then
                 TB_New_Tilt_Rouge.ForeColor = Color.Red
             Else
                 TB_New_Tilt_Rouge.ForeColor = Color.Black
             End If
 
-            If _calibration.Rotation <> calibrationNouvelle.Rotation Then
+            If calibrationCourante.Rotation <> calibrationNouvelle.Rotation Then
                 TB_New_Rotation_Rouge.ForeColor = Color.Red
             Else
                 TB_New_Rotation_Rouge.ForeColor = Color.Black
@@ -95,20 +95,20 @@ Public Class UserControlCalibrationAutomatique
             TB_New_Translation_Vert.Text = calibrationNouvelle.X.ToString
             TB_New_Tilt_Vert.Text = calibrationNouvelle.Tilt.ToString
             TB_New_Rotation_Vert.Text = calibrationNouvelle.Rotation.ToString
-            If _calibration.X <> calibrationNouvelle.X Then
+            If calibrationCourante.X <> calibrationNouvelle.X Then
                 TB_New_Translation_Vert.ForeColor = Color.Red
             Else
                 TB_New_Translation_Vert.ForeColor = Color.Black
             End If
 
 
-            If _calibration.Tilt <> calibrationNouvelle.Tilt Then
+            If calibrationCourante.Tilt <> calibrationNouvelle.Tilt Then
                 TB_New_Tilt_Vert.ForeColor = Color.Red
             Else
                 TB_New_Tilt_Vert.ForeColor = Color.Black
             End If
 
-            If _calibration.Rotation <> calibrationNouvelle.Rotation Then
+            If calibrationCourante.Rotation <> calibrationNouvelle.Rotation Then
                 TB_New_Rotation_Vert.ForeColor = Color.Red
             Else
                 TB_New_Rotation_Vert.ForeColor = Color.Black
@@ -158,8 +158,8 @@ Public Class UserControlCalibrationAutomatique
         If CB_Materiel.Checked = True Then
             ' Checking the head again never re-enables a diode the head lacks or one disabled by
             ' DisableRed or DisableGreen.
-            CB_Rouge.Enabled = Not _disred And True
-            CB_Vert.Enabled = Not _disgreen And True
+            CB_Rouge.Enabled = Not _disred
+            CB_Vert.Enabled = Not _disgreen
         Else
             CB_Rouge.Enabled = False
             CB_Vert.Enabled = False

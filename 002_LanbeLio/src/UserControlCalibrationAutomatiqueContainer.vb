@@ -47,8 +47,8 @@ Public Class UserControlCalibrationAutomatiqueContainer
         _objectTete = objectTete
         ' Every head that reports it is not auto-calibrable is taken out here. The list is the
         ' caller's own object, so the caller sees the removal too.
-        Dim mesTeteCalibrableAuto As IEnumerable(Of ILaserHead) = _objectTete.Where(Function(o) Not o.IsCalibrableAuto())
-        For Each tete As ILaserHead In mesTeteCalibrableAuto.ToList()
+        Dim tetesNonCalibrablesAuto As IEnumerable(Of ILaserHead) = _objectTete.Where(Function(o) Not o.IsCalibrableAuto())
+        For Each tete As ILaserHead In tetesNonCalibrablesAuto.ToList()
             _objectTete.Remove(tete)
         Next
 
@@ -391,9 +391,9 @@ Public Class UserControlCalibrationAutomatiqueContainer
         '#Region "GetSelectedUserControls"
         Dim res As IList(Of UserControlCalibrationAutomatique) = New List(Of UserControlCalibrationAutomatique)
 
-        For Each uucca As UserControlCalibrationAutomatique In _calibrationAutomatiques
-            If (uucca.IsChecked()) Then
-                res.Add(uucca)
+        For Each uclc As UserControlCalibrationAutomatique In _calibrationAutomatiques
+            If (uclc.IsChecked()) Then
+                res.Add(uclc)
             End If
         Next
         Return res
