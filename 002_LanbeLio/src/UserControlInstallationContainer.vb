@@ -44,14 +44,14 @@ Public Class UserControlInstallationContainer
 
                 ' Each head goes to mechanical zero before its row is built, and rows alternate
                 ' LightGray and White.
-                For Each objectTete As ILaserHead In Me._objectTete
-                    objectTete.moveToMechanicalZero(False)
+                For Each tete As ILaserHead In Me._objectTete
+                    tete.moveToMechanicalZero(False)
 
                     If (firstItem) Then
-                        nextPoint = InitControl(objectTete, nextPoint, Color.LightGray)
+                        nextPoint = InitControl(tete, nextPoint, Color.LightGray)
                         firstItem = False
                     Else
-                        nextPoint = InitControl(objectTete, nextPoint, Color.White)
+                        nextPoint = InitControl(tete, nextPoint, Color.White)
                         firstItem = True
                     End If
                 Next
@@ -72,15 +72,15 @@ Public Class UserControlInstallationContainer
     ''' 90, 130. Returns where the next row goes.
     ''' </summary>
     Public Function InitControl(laserHead As ILaserHead, position As Point, backColor As Color) As Point
-        Dim userControlDance As New UserControlInstallation(laserHead)
-        userControlDance.NomLaser.Text = laserHead.TypeTete
-        userControlDance.Location = position
-        userControlDance.BackColor = backColor
-        userControlDance.InitRadioButtons()
-        Me.GB_Installation.Controls.Add(userControlDance)
-        Me._userControlInstallation.Add(userControlDance)
+        Dim installationControl As New UserControlInstallation(laserHead)
+        installationControl.NomLaser.Text = laserHead.TypeTete
+        installationControl.Location = position
+        installationControl.BackColor = backColor
+        installationControl.InitRadioButtons()
+        Me.GB_Installation.Controls.Add(installationControl)
+        Me._userControlInstallation.Add(installationControl)
 
-        Return New Point(userControlDance.Location.X, userControlDance.Location.Y + userControlDance.Height)
+        Return New Point(installationControl.Location.X, installationControl.Location.Y + installationControl.Height)
     End Function
 
     Public Property Panel As Panel

@@ -11,7 +11,7 @@ Public Class UserControlMonitoringContainer
     Private _objectTete As IList(Of ILaserHead)
     Private _panelContainer As Panel
     Private _previousPoint As Point
-    Private ReadOnly _userControlInstallation As New List(Of UserControlMonitoring)
+    Private ReadOnly _userControlMonitoring As New List(Of UserControlMonitoring)
 
     Private _stopping As Boolean
 
@@ -32,15 +32,15 @@ Public Class UserControlMonitoringContainer
 
         ' A null list adds no rows, but the buttons are still set.
         If Me._objectTete IsNot Nothing Then
-            Dim withLightBlue = True
+            Dim withLightGray = True
             For Each laserHead In Me._objectTete
                 ' alternance de couleur
-                If withLightBlue Then
+                If withLightGray Then
                     positionInitialeNomTypeTete = Me.InitControl(laserHead, positionInitialeNomTypeTete, Color.LightGray)
-                    withLightBlue = False
+                    withLightGray = False
                 Else
                     positionInitialeNomTypeTete = Me.InitControl(laserHead, positionInitialeNomTypeTete, Color.White)
-                    withLightBlue = True
+                    withLightGray = True
                 End If
             Next
         End If
@@ -58,7 +58,7 @@ Public Class UserControlMonitoringContainer
         userControl.FillMetrics()
 
         GB_Installation.Controls.Add(userControl)
-        Me._userControlInstallation.Add(userControl)
+        Me._userControlMonitoring.Add(userControl)
         ' The next row starts right under this one: at (10, 50) with height 40, the next goes to
         ' (10, 90).
         Return New Point(userControl.Location.X, userControl.Location.Y + userControl.Height)
@@ -75,7 +75,7 @@ Public Class UserControlMonitoringContainer
 
     Public Property ListUserControl As List(Of UserControlMonitoring)
         Get
-            Return Me._userControlInstallation
+            Return Me._userControlMonitoring
         End Get
         Set(ByVal value As List(Of UserControlMonitoring))
 
@@ -100,7 +100,7 @@ Public Class UserControlMonitoringContainer
             ' This loop runs on the UI thread. DoEvents lets Stop and Quit clicks run and set
             ' _stopping; without it the loop never ends and the panel freezes.
             While Not Me._stopping
-                For Each userControl In Me._userControlInstallation
+                For Each userControl In Me._userControlMonitoring
                     userControl.LaserHeadSelect.Translation.Ping()
                     userControl.FillMetrics()
                 Next
