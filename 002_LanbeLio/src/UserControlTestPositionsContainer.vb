@@ -258,13 +258,12 @@ Public Class UserControlTestPositionsContainer
 
             ' POSITION POSITIF
             Try
-                Dim consigne As Integer = CONSIGNEMAX
                 Dim i As Integer
 
                 ' With PAS 10 and CONSIGNEMAX 250 this gives 26 set positions, from 0 to 250. Each
                 ' value must stay within the Minimum and Maximum that Load set on TB_progress, or
                 ' setting Value throws.
-                For i = 0 To consigne Step PAS
+                For i = 0 To CONSIGNEMAX Step PAS
                     _consigneDeplacement = getConsigne(i, _consigneDeplacement)
                     Deplacement(_consigneDeplacement)
                     ' A stop clicked during the move has already sent the heads to 0 and shown 0.
@@ -294,11 +293,10 @@ Public Class UserControlTestPositionsContainer
 
             ' POSITION NEGATIVE
             Try
-                Dim consigne As Integer = CONSIGNEMIN
                 Dim i As Integer
 
                 ' Starts at -PAS so 0 is not repeated: 25 set positions, from -10 to -250.
-                For i = -PAS To consigne Step -PAS
+                For i = -PAS To CONSIGNEMIN Step -PAS
                     _consigneDeplacement = getConsigne(i, _consigneDeplacement)
                     Deplacement(_consigneDeplacement)
                     ' A stop clicked during the move has already sent the heads to 0 and shown 0.
@@ -385,19 +383,19 @@ Public Class UserControlTestPositionsContainer
         Next
     End Sub
 
-    Private Sub AddtoList(listeNoms As List(Of WelviMex.Hardware.ILaserHead), axes As AxeEnum)
-        _listeTete.AddRange(listeNoms)
-        For Each te As ILaserHead In listeNoms
+    Private Sub AddtoList(tetes As List(Of WelviMex.Hardware.ILaserHead), axes As AxeEnum)
+        _listeTete.AddRange(tetes)
+        For Each tete As ILaserHead In tetes
             ' A head of type T on axis Y is listed as "T (Y) ". DeleteTeteFromList looks for this
             ' exact text.
-            _listeNomTete.Add(te.TypeTete & " (" & axes.ToString & ") ")
+            _listeNomTete.Add(tete.TypeTete & " (" & axes.ToString & ") ")
         Next
     End Sub
 
     Private Sub FillHeadList()
         Dim sb As New StringBuilder
-        For Each tete As String In _listeNomTete
-            sb.AppendLine(tete)
+        For Each nom As String In _listeNomTete
+            sb.AppendLine(nom)
         Next
         TB_teteactives.Text = sb.ToString()
     End Sub
