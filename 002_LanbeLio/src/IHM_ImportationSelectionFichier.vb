@@ -54,21 +54,19 @@ Public Class IHM_ImportationSelectionFichier
 
     Private Sub Traiter_Direct(ByVal ContenuFichierTps As Byte(), ByVal SrcDef As TPS.TpsSourceDefinition)
         Try
-            Dim NSeanceTmp As BObjects.RtPlan = New BObjects.RtPlan()
-
-            NSeanceTmp = Services.ServiceFactory.Instance.CreateTpsService().ParseFichierTps(ContenuFichierTps, SrcDef)
+            Dim seance As BObjects.RtPlan = Services.ServiceFactory.Instance.CreateTpsService().ParseFichierTps(ContenuFichierTps, SrcDef)
             ' After this, Comment and FirstName are never Nothing on a kept plan.
-            If NSeanceTmp.Comment Is Nothing Then NSeanceTmp.Comment = String.Empty
-            If NSeanceTmp.PlanPatient.FirstName Is Nothing Then NSeanceTmp.PlanPatient.FirstName = String.Empty
+            If seance.Comment Is Nothing Then seance.Comment = String.Empty
+            If seance.PlanPatient.FirstName Is Nothing Then seance.PlanPatient.FirstName = String.Empty
 
             ' A plan is kept only when both TpsId and Name are neither Nothing nor empty.
             ' Otherwise ParsedSeance keeps its previous value and the user gets a warning.
-            If NSeanceTmp.PlanPatient.TpsId IsNot Nothing And NSeanceTmp.PlanPatient.TpsId <> String.Empty Then
+            If seance.PlanPatient.TpsId IsNot Nothing And seance.PlanPatient.TpsId <> String.Empty Then
 
 
                             'on vérifie qu'un patient existe pour afficher la fiche du patient
-                If (NSeanceTmp.PlanPatient.Name IsNot Nothing And NSeanceTmp.PlanPatient.Name <> String.Empty) Then
-                    ParsedSeance = NSeanceTmp
+                If (seance.PlanPatient.Name IsNot Nothing And seance.PlanPatient.Name <> String.Empty) Then
+                    ParsedSeance = seance
                 Else
                     MsgBox(My.Resources.Messages.Alert_Aucunnomtpspatient, MsgBoxStyle.ApplicationModal)
 
@@ -119,8 +117,8 @@ Public Class IHM_ImportationSelectionFichier
         Try
             ' The phantom plan is parsed with a default source definition, from a path relative to
             ' the working directory.
-            Dim _SourceDef As TPS.TpsSourceDefinition = New TPS.TpsSourceDefinition
-            Me.Traiter_Direct(My.Computer.FileSystem.ReadAllBytes("Config/StaticPhantom.txt"), _SourceDef)
+            Dim sourceDef As TPS.TpsSourceDefinition = New TPS.TpsSourceDefinition
+            Me.Traiter_Direct(My.Computer.FileSystem.ReadAllBytes("Config/StaticPhantom.txt"), sourceDef)
         Catch ex As Exception
             log.ErrorFormat("Ouvrir_StaticPhantom: {0}", ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Critical, My.Resources.Messages.Alert_Error)
