@@ -58,9 +58,9 @@ Public Class IHM_ModifierUtilisateur
                 MessageBox.Show(My.Resources.Messages.Alert_Mercidesaisirleusernamedelutilisateur, My.Resources.Messages.Alert_Error, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 TB_Username.Focus()
             Else
-                Dim resultatCreation As Boolean = ServiceFactory.Instance.CreateUtilisateurService.UserModify(SystemUserCourant.Username, TB_Nom.Text, TB_Prenom.Text, TB_Password.Text, TB_Username.Text, CB_Profil.SelectedItem.ToString)
+                Dim resultatModification As Boolean = ServiceFactory.Instance.CreateUtilisateurService.UserModify(SystemUserCourant.Username, TB_Nom.Text, TB_Prenom.Text, TB_Password.Text, TB_Username.Text, CB_Profil.SelectedItem.ToString)
 
-                If resultatCreation = True Then
+                If resultatModification = True Then
                     IHM_ListingUtilisateurs.DGV_Utilisateurs_DataBind()
                 Else
                     MessageBox.Show(My.Resources.Messages.Alert_Uneerreurestsurvenuelorsdelamodificationdelutilisateur, My.Resources.Messages.Alert_Error, MessageBoxButtons.OK, MessageBoxIcon.Warning)
