@@ -42,8 +42,6 @@ Public Class LoginForm1
 
             End If
             If ServiceFactory.Instance.CreateUtilisateurService().UserCheck(TB_Username.Text, TB_Password.Text) Then 'Check if user/pass are correct
-                Dim frmmain As Form01_appli
-
                 B_Valider.Enabled = False
 
                 My.Settings.UsernameSave = TB_Username.Text
@@ -54,8 +52,7 @@ Public Class LoginForm1
                 BObjects.SystemUser.CurrentUser = ServiceFactory.Instance.CreateUtilisateurService().CurrentUser
                 Cursor.Current = Cursors.Default
                 My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Exclamation)
-                frmmain = Form01_appli
-                frmmain.Show()
+                Form01_appli.Show()
                 ' Must be set before Close below; otherwise FormClosing would call
                 ' Application.Exit right after the main window opened.
                 _onclickValidateBtn = True
