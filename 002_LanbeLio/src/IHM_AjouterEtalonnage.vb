@@ -337,20 +337,20 @@ Public Class IHM_AjouterEtalonnage
 
         graphePane.CurveList.Clear()
 
-        Dim myCurve1 As LineItem = graphePane.AddCurve(My.Resources.Messages.Etalonnage_WithoutAxisCalibration, Me.graphWithoutCalibration, Color.Red, SymbolType.Circle)
-        myCurve1.Line.Width = 2.0F
-        myCurve1.Symbol.Size = 3
-        myCurve1.Symbol.Fill = New Fill(myCurve1.Color)
-        myCurve1.IsY2Axis = False
+        Dim myCurveWithoutCalibration As LineItem = graphePane.AddCurve(My.Resources.Messages.Etalonnage_WithoutAxisCalibration, Me.graphWithoutCalibration, Color.Red, SymbolType.Circle)
+        myCurveWithoutCalibration.Line.Width = 2.0F
+        myCurveWithoutCalibration.Symbol.Size = 3
+        myCurveWithoutCalibration.Symbol.Fill = New Fill(myCurveWithoutCalibration.Color)
+        myCurveWithoutCalibration.IsY2Axis = False
         Dim myCurveInterpolation As LineItem = graphePane.AddCurve(My.Resources.Messages.Etalonnage_Interpolation, Me.graphInterpolation, Color.Green, SymbolType.Circle)
         myCurveInterpolation.Line.Width = 2.0F
         myCurveInterpolation.IsY2Axis = False
         myCurveInterpolation.Symbol.IsVisible = False
-        Dim myCurve2 As LineItem = graphePane.AddCurve(My.Resources.Messages.Etalonnage_WithAxisCalibration, Me.graphWithCalibration, Color.Blue, SymbolType.Circle)
-        myCurve2.Line.Width = 2.0F
-        myCurve2.Symbol.Size = 3
-        myCurve2.Symbol.Fill = New Fill(myCurve2.Color)
-        myCurve2.IsY2Axis = False
+        Dim myCurveWithCalibration As LineItem = graphePane.AddCurve(My.Resources.Messages.Etalonnage_WithAxisCalibration, Me.graphWithCalibration, Color.Blue, SymbolType.Circle)
+        myCurveWithCalibration.Line.Width = 2.0F
+        myCurveWithCalibration.Symbol.Size = 3
+        myCurveWithCalibration.Symbol.Fill = New Fill(myCurveWithCalibration.Color)
+        myCurveWithCalibration.IsY2Axis = False
 
         graph.AxisChange()
 

@@ -291,16 +291,16 @@ Public Class IHM_EtalonnageManuel
             .CurveList.Clear()
 
             ' Ajout des courbes
-            Dim c1 As LineItem = .AddCurve(My.Resources.Messages.Etalonnage_WithoutAxisCalibration, graphWithoutCalibration, Color.Red, SymbolType.Circle)
-            c1.Line.Width = 2
-            c1.Symbol.Size = 3
-            c1.Symbol.Fill = New Fill(c1.Color)
-            c1.IsY2Axis = False
+            Dim curveWithoutCalibration As LineItem = .AddCurve(My.Resources.Messages.Etalonnage_WithoutAxisCalibration, graphWithoutCalibration, Color.Red, SymbolType.Circle)
+            curveWithoutCalibration.Line.Width = 2
+            curveWithoutCalibration.Symbol.Size = 3
+            curveWithoutCalibration.Symbol.Fill = New Fill(curveWithoutCalibration.Color)
+            curveWithoutCalibration.IsY2Axis = False
 
-            Dim c4 As LineItem = .AddCurve(My.Resources.Messages.Etalonnage_Interpolation, graphInterpolation, Color.Green, SymbolType.Circle)
-            c4.Line.Width = 2
-            c4.IsY2Axis = False
-            c4.Symbol.IsVisible = False
+            Dim curveInterpolation As LineItem = .AddCurve(My.Resources.Messages.Etalonnage_Interpolation, graphInterpolation, Color.Green, SymbolType.Circle)
+            curveInterpolation.Line.Width = 2
+            curveInterpolation.IsY2Axis = False
+            curveInterpolation.Symbol.IsVisible = False
 
         End With
 
