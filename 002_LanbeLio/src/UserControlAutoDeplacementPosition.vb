@@ -277,11 +277,8 @@ Public Class UserControlAutoDeplacementPosition
     End Sub
 
     Private Sub ConsigneX_TextChanged(sender As System.Object, e As System.EventArgs) Handles ConsigneX.TextChanged
-        Dim valuex As String
-        valuex = ConsigneX.Text
-
         'Si la valeur rentrée est vide, la consigne X vaut 0
-        If valuex = "" Then
+        If ConsigneX.Text = "" Then
             ConsX = 0
             ConsigneX.ForeColor = SystemColors.WindowText
             Exit Sub
@@ -317,11 +314,8 @@ Public Class UserControlAutoDeplacementPosition
     End Sub
 
     Private Sub ConsigneZ_TextChanged(sender As System.Object, e As System.EventArgs) Handles ConsigneZ.TextChanged
-        Dim valuez As String
-        valuez = ConsigneZ.Text
-
         'Si la valeur rentrée est vide, la consigne Z vaut 0
-        If valuez = "" Then
+        If ConsigneZ.Text = "" Then
             ConsZ = 0
             ConsigneZ.ForeColor = SystemColors.WindowText
             Exit Sub
@@ -355,11 +349,8 @@ Public Class UserControlAutoDeplacementPosition
     End Sub
 
     Private Sub ConsigneY_TextChanged(sender As System.Object, e As System.EventArgs) Handles ConsigneY.TextChanged
-        Dim valuey As String
-        valuey = ConsigneY.Text
-
         'Si la valeur rentrée est vide, la consigne Y vaut 0
-        If valuey = "" Then
+        If ConsigneY.Text = "" Then
             ConsY = 0
             ConsigneY.ForeColor = SystemColors.WindowText
             Exit Sub
