@@ -5,7 +5,7 @@ Imports WelviMex
 Imports WelviMex.Hardware
 
 ''' <summary>
-''' Issue 6: colours, re-initialisation, installation, equipment test and monitoring of the heads,
+''' Colours, re-initialisation, installation, equipment test and monitoring of the heads,
 ''' driven from the main window as a user does. Any dialog shown meanwhile is closed and counted.
 ''' </summary>
 <Collection("started program")>
