@@ -258,8 +258,8 @@ Public Class UserControlCalibrationManuelle
             End If
         Next
         ' The reference-cell configuration is looked up by the head's rail address.
-        Dim con As IList(Of PhantomConfig) = ServiceFactory.Instance.GetConfigurationService().PhantomCommonConfig.GetHeadConfiguration(_laserHeadSelected.RailAdr)
-        ServiceFactory.Instance.GetCalibrationService().LightPhantomCells(_laserHeadSelected, con)
+        Dim config As IList(Of PhantomConfig) = ServiceFactory.Instance.GetConfigurationService().PhantomCommonConfig.GetHeadConfiguration(_laserHeadSelected.RailAdr)
+        ServiceFactory.Instance.GetCalibrationService().LightPhantomCells(_laserHeadSelected, config)
     End Sub
 
 
