@@ -50,12 +50,12 @@ Public Class UserControlAutoTest
 
         log.DebugFormat("Rafraichissement des valeurs de position pour la laserHead : {0}", _laserHeadSelected.TypeTete)
 
-        Dim posEncoder As Integer
-        posEncoder = Me._laserHeadSelected.TiltFromMotor
-        PostActuelleTilt.Text = posEncoder.ToString()
+        Dim posMotor As Integer
+        posMotor = Me._laserHeadSelected.TiltFromMotor
+        PostActuelleTilt.Text = posMotor.ToString()
 
-        If posEncoder <= TrackBarTilt.Maximum And posEncoder >= TrackBarTilt.Minimum Then
-            TrackBarTilt.Value = posEncoder
+        If posMotor <= TrackBarTilt.Maximum And posMotor >= TrackBarTilt.Minimum Then
+            TrackBarTilt.Value = posMotor
             TrackBarTilt.Enabled = True
         Else
             TrackBarTilt.Enabled = False
@@ -65,12 +65,12 @@ Public Class UserControlAutoTest
     Public Sub InitPositionsPhi()
 
         log.DebugFormat("Rafraichissement des valeurs de position pour la laserHead : {0}", _laserHeadSelected.TypeTete)
-        Dim posEncoder As Integer
-        posEncoder = Me._laserHeadSelected.RotationFromMotor
-        PosActuelleRotation.Text = posEncoder.ToString()
+        Dim posMotor As Integer
+        posMotor = Me._laserHeadSelected.RotationFromMotor
+        PosActuelleRotation.Text = posMotor.ToString()
 
-        If posEncoder <= TrackBarRotation.Maximum And posEncoder >= TrackBarRotation.Minimum Then
-            TrackBarRotation.Value = posEncoder
+        If posMotor <= TrackBarRotation.Maximum And posMotor >= TrackBarRotation.Minimum Then
+            TrackBarRotation.Value = posMotor
             TrackBarRotation.Enabled = True
         Else
             TrackBarRotation.Enabled = False
