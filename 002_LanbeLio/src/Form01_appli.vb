@@ -138,7 +138,7 @@ Public Class Form01_appli
     ''' CalculateDpiScale must run first, because the font, icon sizes and menu layout below all
     ''' read currentDpiScale.
     ''' </summary>
-    Private Sub Form01_Gamme_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form01_appli_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Calcule l'échelle DPI actuelle
         CalculateDpiScale()

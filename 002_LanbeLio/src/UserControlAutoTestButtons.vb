@@ -7,7 +7,7 @@ Public Class UserControlAutoTestButtons
     Public Event DemarrerTestContinuClicked(sender As Object, e As EventArgs)
     Public Event StopTestClicked(sender As Object, e As EventArgs)
 
-    Private Sub UserControlCalibrationAutomatiqueButtons_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub UserControlAutoTestButtons_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
     ''' <summary>

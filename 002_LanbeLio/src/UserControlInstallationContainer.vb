@@ -25,7 +25,7 @@ Public Class UserControlInstallationContainer
         Me._objectTete = objectTete
     End Sub
 
-    Private Sub UserControlAutoTestLoad(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub UserControlInstallationLoad(sender As Object, e As EventArgs) Handles Me.Load
         Dim nextPoint As Point
 
         Try

@@ -194,7 +194,7 @@ Public Class UserControlTestPositionsContainer
             ' Sends all heads to the origin once when the screen opens, before any axis is chosen.
             DeplacementService.Deplacement(_consigneDeplacement, Nothing)
         Catch ex As Exception
-            _log.ErrorFormat("UserControlAutoTestLoad: {0}", ex.Message)
+            _log.ErrorFormat("UserControlTestPositionsContainer_Load: {0}", ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Critical, My.Resources.Messages.Alert_Error)
         Finally
             ' Surveillance is restarted even if loading failed.
