@@ -184,11 +184,9 @@ Public Class MovingHeadsTests
             ' A report chosen in the dialog goes to the desktop's opener: a script first on PATH records its argument.
             Dim report = IO.Path.GetFullPath(IO.Path.Combine(archives.GetCQRep(ArchiveType.Deplacement), "chosen report.pdf"))
             IO.File.WriteAllText(report, "")
-            Dim opener = IO.Directory.CreateDirectory("opener").FullName
+            Dim opener = IO.Path.GetFullPath("opener")
             Dim opened = IO.Path.Combine(opener, "opened")
             IO.File.Delete(opened)
-            IO.File.WriteAllText(IO.Path.Combine(opener, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & opened & """" & vbLf)
-            Process.Start("chmod", "+x """ & opener & "/xdg-open""").WaitForExit()
             Environment.SetEnvironmentVariable("PATH", opener & ":" & Environment.GetEnvironmentVariable("PATH"))
             closer.Dispose()
             Dim chooser As New Timer With {.Interval = 50}

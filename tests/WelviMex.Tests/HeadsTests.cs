@@ -77,4 +77,16 @@ public class HeadsTests
         head.XMoveToSafe(head.XFromEncoderRounded, () => ++passes > 30 ? throw new TimeoutException() : false);
         Assert.Equal(1, passes);
     }
+
+    [Fact]
+    public void AnX950HeadSettlesFromAReadingWhoseSnappedErrorOvershootsTheWindow()
+    {
+        var head = HitSystem.Instance.TetesMap[1];
+        // Reads -11458 here, which the 5-unit snap makes -11460: a correction of the snapped +5
+        // went to -11452.5 and back for good.
+        head.Translation.GoTo(30713);
+        var passes = 0;
+        head.XMoveToSafe(-11455, () => ++passes > 30 ? throw new TimeoutException() : false);
+        Assert.Equal(-11455, head.XFromEncoderRounded);
+    }
 }

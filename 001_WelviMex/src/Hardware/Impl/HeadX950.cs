@@ -45,8 +45,9 @@ namespace WelviMex.Hardware.Impl
 
         protected override bool motorcommand()
         {
-            // Math.Round uses banker's rounding, so an exact 2.5 becomes 2.
-            int d = (int)(Math.Round((deplErreur * TranslationScale / XScale), 0));
+            // The correction comes from the encoder error before the 5-unit snap, which would make
+            // it overshoot the window; Math.Round uses banker's rounding, so an exact 2.5 becomes 2.
+            int d = (int)(Math.Round(((xTarget - XFromEncoder) * TranslationScale / XScale), 0));
             return TranslationStepper.GoToNoWaitRelative(d, GetRailXVelocity());
         }
 
